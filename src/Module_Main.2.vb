@@ -24,6 +24,40 @@ Partial Module Module_Main
     Public UpdateDb As Boolean
 
     Public dbFileTypeFlag As Short
+
+    ' dbFileType codes as CollateMailData groups them: Access files (0 Jet .mdb, 1 ACE .accdb) update
+    ' the table by its bare name, Excel workbooks (10 Excel 8.0, 11 Excel 12.0) the sheet as [name$].
+    Public Const MSACCESS_2000 As Short = 0
+    Public Const MSACCESS As Short = 1
+    Public Const EXCEL_2003 As Short = MSACCESS_2000
+    Public Const EXCEL As Short = MSACCESS
+    Public Const MSACCESS_2007 As Short = 10
+    Public Const EXCEL_2007 As Short = 11
+
+    ' Results of CollateMailData/CollateMailData2; -301 and -302 are the codes FErrorLog explains.
+    Public Const DB_SUCCEED As Short = 0
+    Public Const DB_EXECUTE_ERR As Short = -301
+    Public Const DB_CONNECT_ERR As Short = -302
+    Public Const DB_UNKNOWN As Short = -300
+
+    ' The dbFileType codes as FTrueData names them; FoxPro, CSV and TSV have no code of their own.
+    Public Enum edbFileType As Short
+        Access2000 = 0
+        Access2003 = 1
+        Excel2000 = 10
+        Excel2003 = 11
+        FoxPro2_0 = -1
+        FoxPro2_5 = -2
+        Csv = -3
+        Tsv = -4
+    End Enum
+
+    ''' <summary>
+    ''' The operating system's name, in which F_Calvibex looks for "Server".
+    ''' </summary>
+    Public Function WindowsVesionCheck() As String
+        Return My.Computer.Info.OSFullName & " " & Environment.OSVersion.VersionString
+    End Function
     Public MdbFileName As String
     Public tableName As String
 
@@ -120,10 +154,6 @@ Partial Module Module_Main
     Public RcvMethod As Short
 
     Public AutoFlag As Short
-    Public Structure rtnInfoCode
-        Dim YYYYMMDD As String
-        Dim Message As String
-    End Structure
     Public rtnInfo() As rtnInfoCode
     Public rtnCount As Integer
 
@@ -157,12 +187,6 @@ Partial Module Module_Main
     ''' <summary>
     ''' DBField and subDBField are read from index 1 to fieldNum/subfieldNum, matching getDBInfo.
     ''' </summary>
-    Public Structure DBFiledDef
-        Dim name As String
-        Dim DBFieldName As String
-        Dim Size As Integer
-        Dim Type As Integer
-    End Structure
     Public DBField() As DBFiledDef
     Public fieldNum As Integer
     Public fieldData() As String
@@ -173,12 +197,6 @@ Partial Module Module_Main
     Public fieldNo() As Short
     Public Separator As Short
 
-    Public Structure ExcelFieldDef
-        Dim ExcelName As String
-        Dim DBName As String
-        Dim Size As Integer
-        Dim Type As Integer
-    End Structure
     Public ExcelField() As ExcelFieldDef
     Public ExcelFieldNum As Integer
 

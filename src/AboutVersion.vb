@@ -1,0 +1,3 @@
+Public Class AboutVersion
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class DialogLicensing
+    Inherits System.Windows.Forms.Form
+End Class

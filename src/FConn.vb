@@ -1,0 +1,3 @@
+Public Class FConn
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class FReceiveLog
+    Inherits System.Windows.Forms.Form
+End Class

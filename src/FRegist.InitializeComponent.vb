@@ -1,0 +1,4 @@
+Partial Friend Class FRegist
+    Private Sub InitializeComponent()
+    End Sub
+End Class

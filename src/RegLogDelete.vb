@@ -1,0 +1,3 @@
+Public Class RegLogDelete
+    Inherits System.Windows.Forms.Form
+End Class
