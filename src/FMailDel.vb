@@ -505,7 +505,7 @@ Friend Class FMailDel
                 If (rs.Item("ContentTypeCheck") = True) Then
                     TypeCheckFlag = 1
                     If IsDBNull((rs.Item("CharsetText").ToString())) Then
-                        strCharset = "iso-2202-jp"
+                        strCharset = "iso-2022-jp"
                     Else
                         strCharset = rs.Item("CharsetText").ToString()
                     End If

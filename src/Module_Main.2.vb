@@ -15,7 +15,7 @@ Partial Module Module_Main
     ''' SYS_FILE_NAME and REG_FILE_NAME name the same file.
     ''' </summary>
     Public Const SYS_FILE_NAME As String = "bpReg.nbs" '//old "SysReg.ini"
-    Public Const DEFAULT_CHARASET As String = "iso-2202-jp"
+    Public Const DEFAULT_CHARASET As String = "iso-2022-jp"
 
     Public Const REGPASS As String = "YOUR_REG_DB_PASSWORD"
 
