@@ -1,5 +1,7 @@
-' Stand-in for ADODB.Stream of the ADODB COM library, which this machine lacks: converts text and bytes
-' between character sets with System.Text.Encoding.
+' Stand-in for ADODB.Stream of the ADODB COM library, which this machine lacks: a buffer of bytes that
+' is written and read as binary or as text in a character set, converted with System.Text.Encoding.
+Imports System.Text
+
 Namespace Global.ADODB
 
     Public Enum StreamTypeEnum
@@ -13,19 +15,55 @@ Namespace Global.ADODB
     End Enum
 
     Public Class Stream
-        Public Property Type As StreamTypeEnum
-        Public Property Charset As String
+        Private ReadOnly buffer As New IO.MemoryStream
+        Public Property Type As StreamTypeEnum = StreamTypeEnum.adTypeText
+        Public Property Charset As String = "Unicode"
+        ' Called by Flush, so that a CDO body part takes what was written into its content stream.
+        Friend Flushed As Action(Of Stream)
+
         Public Property Position As Integer
+            Get
+                Return CInt(buffer.Position)
+            End Get
+            Set(value As Integer)
+                buffer.Position = value
+            End Set
+        End Property
+
         Public Sub Open()
         End Sub
+
         Public Sub Close()
         End Sub
+
+        Public Sub Flush()
+            If Flushed IsNot Nothing Then Flushed(Me)
+        End Sub
+
         Public Sub Write(ByVal Buffer As Byte())
+            Me.buffer.Write(Buffer, 0, Buffer.Length)
         End Sub
+
         Public Sub WriteText(ByVal Data As String, Optional ByVal Options As StreamWriteEnum = StreamWriteEnum.adWriteChar)
+            If Options = StreamWriteEnum.adWriteLine Then Data &= vbCrLf
+            Write(Encoding.GetEncoding(Charset).GetBytes(Data))
         End Sub
+
+        ' NumChars -1 reads the rest; otherwise at most that many characters, and Position moves past them.
         Public Function ReadText(Optional ByVal NumChars As Integer = -1) As String
-            Throw New NotImplementedException()
+            Dim enc As Encoding = Encoding.GetEncoding(Charset)
+            Dim rest(CInt(buffer.Length - buffer.Position) - 1) As Byte
+            buffer.Read(rest, 0, rest.Length)
+            Dim text As String = enc.GetString(rest)
+            If NumChars >= 0 AndAlso NumChars < text.Length Then
+                text = text.Substring(0, NumChars)
+                buffer.Position -= rest.Length - enc.GetByteCount(text)
+            End If
+            Return text
+        End Function
+
+        Friend Function ToArray() As Byte()
+            Return buffer.ToArray()
         End Function
     End Class
 
