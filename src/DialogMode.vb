@@ -27,7 +27,7 @@ Public Class DialogMode
             '共通システムファイルへのコピー
             SysFileType = 1
             Try
-                Dim progPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\" + _AssemblyName
+                Dim progPath = prgDirName
                 If Not Directory.Exists(strCommonAppDataPath) Then
                     'ないフォルダは作成
                     Directory.CreateDirectory(strCommonAppDataPath & "\")

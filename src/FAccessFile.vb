@@ -535,13 +535,6 @@ Friend Class FAccessFile
 	End Sub
 
     ''' <summary>
-    ''' Any typed edit empties the box, so its text only comes from picking a listed table.
-    ''' </summary>
-    Private Sub AccessTable_TextUpdate(sender As Object, e As EventArgs) Handles AccessTable.TextUpdate
-        AccessTable.Text = ""
-    End Sub
-
-    ''' <summary>
     ''' Any typed edit empties the box, so the text always matches one of the listed type labels
     ''' used by the Select Case in addField_Click.
     ''' </summary>

@@ -124,12 +124,12 @@ Friend Class FLogData
 	End Sub
 	
 	Private Sub DataGridView1_UserDeletingRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowCancelEventArgs) Handles DataGridView1.UserDeletingRow
-		DataGridView1SelectedDelete()
+		e.Cancel = Not DataGridView1SelectedDelete()
 	End Sub
 	
-	Private Sub DataGridView1SelectedDelete()
+	Private Function DataGridView1SelectedDelete() As Boolean
 		If System.Windows.Forms.MessageBox.Show("選択した行を削除してよろしいですか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Cancel Then
-			Exit Sub
+			Return False
 		End If
 		
 		Dim objectCnn As OleDbConnection = New OleDbConnection
@@ -145,7 +145,7 @@ Friend Class FLogData
 			' Only the current row's ID is deleted, even when more rows are selected.
 			objectCm.Parameters.AddWithValue("@ID", DataGridView1.CurrentRow.Cells("ID").Value)
 			objectCm.ExecuteNonQuery()
-			
+			Return True
 		Catch ex As Exception
 			MessageBox.Show("イベントログ削除の際に何らかのエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Finally
@@ -153,10 +153,10 @@ Friend Class FLogData
 				objectCnn.Close()
 			End If
 		End Try
-	End Sub
+	End Function
 	
 	Private Sub mnuDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDelete.Click
-		DataGridView1SelectedDelete()
+		If Not DataGridView1SelectedDelete() Then Exit Sub
 		Dim selectedRow As Integer
 		selectedRow = DataGridView1.CurrentRow.Index
 		DataGridView1.Rows.RemoveAt(selectedRow)

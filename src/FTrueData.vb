@@ -136,7 +136,7 @@ Partial Friend Class FTrueData
                 Case edbFileType.Access2000, edbFileType.Access2003
                     cm.CommandText = "DELETE FROM " & strdbTable & " WHERE ID = ?"
                 Case edbFileType.Excel2000, edbFileType.Excel2003
-                    cm.CommandText = "DELETE FROM [" & strdbTable & "$] WHER ID = ?"
+                    cm.CommandText = "DELETE FROM [" & strdbTable & "$] WHERE ID = ?"
                 Case edbFileType.FoxPro2_0, edbFileType.FoxPro2_5 'FoxPro
                     cm.CommandText = "DELETE FROM " & strdbTable & " WHERE ID = ?"
                 Case edbFileType.Csv 'CSV

@@ -159,12 +159,12 @@ Friend Class F_Calvibex
         If Not String.IsNullOrEmpty(RegSerialKey4) Then 'サーバー用
             ClassRegistry.getSerialServerValue2() 'オプション
             If Len(RegGroupName) = 0 Then
-                SerialCode = Serial_Formation(RegUserName, RegCodeNumber, 2)
+                SerialCode = Serial_Formation(RegUserName, RegCodeNumber, 3)
             Else
-                SerialCode = Serial_Formation(RegGroupName, RegCodeNumber, 2)
+                SerialCode = Serial_Formation(RegGroupName, RegCodeNumber, 3)
             End If
 
-            If SerialCode <> RegSerialKey4 & RegSerialKey5 & RegSerialKey6 Then
+            If SerialCode = RegSerialKey4 & RegSerialKey5 & RegSerialKey6 Then
                 mnuRegServerKey.Enabled = True
                 ModeFlag = 1
             Else
@@ -736,7 +736,7 @@ Friend Class F_Calvibex
             oleDbCommand.Parameters.Clear()
             oleDbCommand.Parameters.Add("@LimitDate", OleDbType.Date).Value = logsave1Date
             Try
-                backupFileName = "C:\ProgramData\Pelvolor\CallaVel\eventLog" & targetDate.ToString("yyyyMMdd") & ".csv"
+                backupFileName = strCommonAppDataPath & "\eventLog" & targetDate.ToString("yyyyMMdd") & ".csv"
                 ' The Text ISAM writes the rows about to be purged to a dated CSV. The file is
                 ' deleted first because SELECT INTO will not write over an existing table. A
                 ' failed export is swallowed, and the DELETE below still runs.
@@ -761,7 +761,7 @@ Friend Class F_Calvibex
             oleDbCommand.Parameters.Add("@LimitDate", OleDbType.Date).Value = logsave2Date
 
             Try
-                backupFileName = "C:\ProgramData\Pelvolor\CallaVel\receiveLog" & targetDate.ToString("yyyyMMdd") & ".csv"
+                backupFileName = strCommonAppDataPath & "\receiveLog" & targetDate.ToString("yyyyMMdd") & ".csv"
                 oleDbCommand.CommandText = "SELECT * INTO [Text;Database=" & System.IO.Path.GetDirectoryName(backupFileName) & "\].[" & System.IO.Path.GetFileName(backupFileName) & "] FROM receiveLog WHERE HeaderDate<=?"
                 IO.File.Delete(backupFileName)
                 oleDbCommand.ExecuteNonQuery()
@@ -779,7 +779,7 @@ Friend Class F_Calvibex
             oleDbCommand.Parameters.Clear()
             oleDbCommand.Parameters.Add("@LimitDate", OleDbType.Date).Value = logsave3Date
             Try
-                backupFileName = "C:\ProgramData\Pelvolor\CallaVel\errorLog" & targetDate.ToString("yyyyMMdd") & ".csv"
+                backupFileName = strCommonAppDataPath & "\errorLog" & targetDate.ToString("yyyyMMdd") & ".csv"
                 oleDbCommand.CommandText = "SELECT * INTO [Text;Database=" & System.IO.Path.GetDirectoryName(backupFileName) & "\].[" & System.IO.Path.GetFileName(backupFileName) & "] FROM errorLog WHERE Date<=?"
                 IO.File.Delete(backupFileName)
                 oleDbCommand.ExecuteNonQuery()
