@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 Imports System.Reflection
 Partial Module Module_Main
 
-    Public Function addEventLog() As Short
+    Public Function addEventLog(ByVal n As Integer) As Short
         Dim rcd As String
         Dim lngSell As Integer
         Dim strText As String
@@ -18,9 +18,9 @@ Partial Module Module_Main
         connLog = New OleDb.OleDbConnection(CStr(setEVLogConnectionString))
         Try
             connLog.Open()
-            ' Writes one row per run result and counts the results with rtnOK above zero. With
-            ' rtnOK values 2, 0, 1 it returns 2. Any failure returns 0, the same as no successes.
-            For lngSell = 0 To rtnCount - 1
+            ' Writes the row of rule n and returns 1 when its rtnOK is above zero. Any failure
+            ' returns 0, the same as no successes.
+            For lngSell = n To n
                 strFrom = New String(rtnInfo(lngSell).Account)
                 ' Each text value is kept to at most 255 characters.
                 If 255 <= Len(strFrom) Then

@@ -43,13 +43,6 @@ Partial Module Module_Main
         End If
 
         Try
-            ' This overwrites the shared tableName with the bracketed "$" form, so tableName must
-            ' hold the bare name on entry; a second call without resetting it would build
-            ' "[[Sheet1$]$]".
-            If dbFileTypeFlag = MSACCESS_2007 Or dbFileTypeFlag = EXCEL_2007 Then
-                tableName = "[" & (Trim(tableName)) & "$]"
-            End If
-
             ingressCounter = TmpCollateMembers.GetUpperBound(0)
 
             ' When both field names are equal, only one UPDATE runs. The first body line is the
@@ -78,7 +71,7 @@ Partial Module Module_Main
                         q = q + 1
 
                     Case MSACCESS_2007, EXCEL_2007
-                        sqlText = "UPDATE " & (Trim(tableName)) & " SET [" &
+                        sqlText = "UPDATE [" & (Trim(tableName)) & "$] SET [" &
                              MarkFldName & "]=? WHERE [" &
                              CollateFldName & "]=?"
                         sqlParams = New String() {TmpCollateMembers(0).Trim, TmpCollateMembers(1).Trim}
@@ -186,7 +179,7 @@ Partial Module Module_Main
                             q = q + 1
 
                         Case MSACCESS_2007, EXCEL_2007
-                            sqlText = "UPDATE " & (Trim(tableName)) & " SET [" &
+                            sqlText = "UPDATE [" & (Trim(tableName)) & "$] SET [" &
                              MarkFldName & "]= 1 WHERE [" &
                             CollateFldName & "]=?"
                             sqlParams = New String() {TmpCollateMembers(il).Trim}
@@ -307,9 +300,6 @@ Partial Module Module_Main
                     q = q + 1
 
                 Case MSACCESS_2007, EXCEL_2007
-                    ' This appends "$" inline and leaves tableName unchanged, so tableName must
-                    ' still be the bare name here. If CollateMailData has already wrapped it, the
-                    ' name gets wrapped twice.
                     sqlText = "UPDATE [" & (tableName.Trim) & "$] SET [" &
                      MarkFldName & "]= 1 WHERE [" &
                     CollateFldName & "]=?"

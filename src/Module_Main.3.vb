@@ -59,6 +59,7 @@ Partial Module Module_Main
         ' header fields, collation fields, PerSubject) keeps the value left by an earlier rule
         ' when that condition is false.
         Do While readData.Read()
+            rtnCnt = rtnCnt + 1
 
             If IsDBNull(readData("POP3Port").ToString()) Then
                 POP3PortNum = 110
@@ -531,7 +532,7 @@ Partial Module Module_Main
                             ' With sub tables linked, main rows are ordered by the link field.
                             ' Table and field names cannot be parameters, so they are concatenated
                             ' exactly as stored in ConnectRule.
-                            CommStr = "SELECT * FROM " & MainTableName & " ORDER BY " & mainLinkName.ToString().Trim()
+                            CommStr = "SELECT * FROM " & MainTableName & " ORDER BY " & subLinkName.ToString().Trim()
                         End If
 
 
@@ -661,7 +662,7 @@ Partial Module Module_Main
 
                         Else
 
-                            CommStr = "SELECT * FROM " & MainTableName & " ORDER BY " & mainLinkName.ToString().Trim()
+                            CommStr = "SELECT * FROM " & MainTableName & " ORDER BY " & subLinkName.ToString().Trim()
 
                         End If
 
@@ -776,7 +777,7 @@ Partial Module Module_Main
             state = readData("ID")
             'mainループの実行
             If StopFlag = 1 Then
-                GoTo Gt_END
+                Exit Do
             End If
 
             'loop--
@@ -800,9 +801,9 @@ Partial Module Module_Main
 
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(100)"
-                    Exit Sub
+                    Exit Do
 
                 ElseIf dbRet = 101 Then  'PasswordKey
                     If ReceiveMethod = 0 Then
@@ -812,9 +813,9 @@ Partial Module Module_Main
                     End If
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(101)"
-                    Exit Sub
+                    Exit Do
                 ElseIf dbRet = 102 Then  'Mail Count
                     If ReceiveMethod = 0 Then
                         rtnInfo(rtnCnt).Result = "メールボックスにメールがありません。"
@@ -853,9 +854,9 @@ Partial Module Module_Main
                     rtnInfo(rtnCnt).Result = "データベースファイルが存在しない可能性があります。"
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(104)"
-                    Exit Sub
+                    Exit Do
                 ElseIf dbRet = -105 Then
 
                     rtnInfo(rtnCnt).Result = "何らかの理由でメールの取得に失敗しました。"
@@ -866,31 +867,31 @@ Partial Module Module_Main
                     rtnInfo(rtnCnt).Result = "テータベースにテーブルが見つかりません。"
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(-110)"
-                    Exit Sub
+                    Exit Do
 
                 ElseIf dbRet = -111 Then
                     rtnInfo(rtnCnt).Result = "定義ファイルが見つかりません。"
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(-111)"
-                    Exit Sub
+                    Exit Do
                 ElseIf dbRet = -112 Then
                     rtnInfo(rtnCnt).Result = "定義ファイルを確認してください。"
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(-112)"
-                    Exit Sub
+                    Exit Do
                 ElseIf dbRet = -113 Then
                     rtnInfo(rtnCnt).Result = "サブテーブル1またはサブテーブル2のテーブル名に予約語が使用されている可能性があります。"
                     rtnInfo(rtnCnt).rtnCode = 1002
 
-                    addEventLog()
+                    addEventLog(rtnCnt)
                     F_Calvibex.lblState.Text = "処理を中止しました。イベントログを確認してください。(-113)"
-                    Exit Sub
+                    Exit Do
                 End If
 
 
@@ -900,7 +901,7 @@ Partial Module Module_Main
             ' here, whatever ModeFlag and TrialLevel hold. Its result only gates the registry
             ' state and the trial-limit check, and setLicenseNote runs when setTrialLimitValue
             ' returns 0.
-            If addEventLog() > 0 And ModeFlag = 0 AndAlso TrialLevel = 0 Then
+            If addEventLog(rtnCnt) > 0 And ModeFlag = 0 AndAlso TrialLevel = 0 Then
                 ClassRegistry.setStateValue(1)
                 If ClassRegistry.setTrialLimitValue() = 0 Then
                     setLicenseNote()
@@ -912,14 +913,11 @@ Partial Module Module_Main
         '#41. Inf Close
         Call readData.Close()
 
-        ' This runs once after the loop. The Exit Sub paths and the jump to Gt_END do not reach
-        ' it.
+        ' This runs once after the loop, also when an error or a cancel leaves it early.
         setRASInterval()
         If Not (Conn Is Nothing) Then
             Conn.Close()
         End If
-
-Gt_END:
 
     End Sub
 

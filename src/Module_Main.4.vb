@@ -17,7 +17,6 @@ Partial Module Module_Main
         Dim buffBack As Byte()
         Dim ct As Short
         Dim ll As Long
-        Dim j As Short
         Dim p1 As Integer
         Dim tmpMD5, recMessage As String
         Dim chkVal As Long
@@ -47,7 +46,7 @@ Partial Module Module_Main
 
             ' Consumes the server greeting so the next read returns the reply to USER.
             ReceiveData()
-            If j = 0 Then
+            If Apop = 0 Then
                 SendData("USER " + strPop3Account + vbCrLf)
                 ReceiveData()
                 If _recMsg.StartsWith("+OK") Then
@@ -680,13 +679,15 @@ Partial Module Module_Main
                 .Timer1.Interval = 10000
 
                 If autoConnectMode = 1 Then
-                    ' i has not been set yet, so the interval is counted from the execDate of
-                    ' rtnInfo(0), which must parse as a date.
-                    nextExecTime = Date.Parse(CStr(rtnInfo(i).execDate)).AddMinutes(autoConnectInterval)
+                    ' The interval is counted from the start of the run, the execDate of rtnInfo(1).
+                    nextExecTime = Date.Parse(CStr(rtnInfo(1).execDate)).AddMinutes(autoConnectInterval)
                 Else
-                    ' The daily time moves one day ahead and is stored through ClassRegistry so it
-                    ' survives a restart.
-                    nextExecTime = autoConnectTime.AddDays(1)
+                    ' The daily time moves ahead by whole days until it is in the future and is
+                    ' stored through ClassRegistry so it survives a restart.
+                    Do While autoConnectTime <= Now
+                        autoConnectTime = autoConnectTime.AddDays(1)
+                    Loop
+                    nextExecTime = autoConnectTime
                     ClassRegistry.setConnectTimeValue(nextExecTime.ToString)
                 End If
                 ' Only hours and minutes are shown, so the date of the next run is not visible.

@@ -375,7 +375,6 @@ Partial Module Module_Main
     Function POP3ConnectTest(ByVal m As Short) As Short
         Dim objSocket As New System.Net.Sockets.TcpClient
         Dim wAPOP As String
-        Dim wMode As Short
 
         If blnSslReceive = False Then
             Try
@@ -392,7 +391,7 @@ Partial Module Module_Main
 
             ' Reads the server greeting. The APOP branch below takes its timestamp from _recMsg.
             ReceiveData()
-            If wMode = 0 Then
+            If Apop = 0 Then
                 '２．ユーザー名の送信
                 SendData("USER " & strPop3Account & vbCrLf)
                 ReceiveData()

@@ -35,7 +35,6 @@ Partial Module Module_Main
         Dim tmpByte() As Byte = Nothing
         Dim bArr As Byte()
         Dim RecvLen As Integer
-        Dim ss As Short
         Dim tmpReadLine As Short
 
         Dim checkMessage As String
@@ -205,7 +204,7 @@ Partial Module Module_Main
 
             '+OK応答
             ReceiveData()
-            If ss = 0 Then  'add 0030
+            If Apop = 0 Then  'add 0030
                 'USER コマンドを送信
                 SendData("USER " & strPop3Account & vbCrLf)
 
@@ -1869,10 +1868,9 @@ Partial Module Module_Main
             rtnInfo(tmpCount).Result = (RTrim(New String(rtnInfo(tmpCount).Result)) & checkMessage).ToCharArray
         End If
 
-        ' delNG receives the number of deleted messages.
         rtnInfo(tmpCount).rtnOK = tmpOK
         rtnInfo(tmpCount).rtnNG = tmpNG
-        rtnInfo(tmpCount).delNG = tmpDel
+        rtnInfo(tmpCount).delOK = tmpDel
 
         ' rtnCode is set only when some message failed. Otherwise it keeps its previous value.
         ' ErrorNotification runs once here, in addition to the per-message setErrMail calls.

@@ -464,7 +464,7 @@ h_getFieldName1:
             ReDim subfieldData(schema1.Rows.Count)
             subfieldNum = schema1.Rows.Count
 
-            cnt = 0
+            cnt = 1
             For Each r As DataRow In schema1.Rows
                 subDBField(cnt).name = r.Item("ColumnName")
                 subDBField(cnt).Size = r.Item("ColumnSize")

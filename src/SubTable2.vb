@@ -606,7 +606,7 @@ catchError:
 
 
     ''' <summary>
-    ''' Copies name, size and type from each schema2 row, storing them from index 0 upward.
+    ''' Copies name, size and type from each schema2 row, storing them from index 1 upward.
     ''' tmpTableName is checked only for being empty.
     ''' </summary>
     Public Function getSubFieldName2(ByRef tmpTableName As String) As Short
@@ -628,7 +628,7 @@ catchError:
             'subfieldNumにテーブル項目数格納
             subfield2Num = schema2.Rows.Count
 
-            idx = 0
+            idx = 1
             For Each row As System.Data.DataRow In schema2.Rows
 
                 'subDBField[n].name項目名
