@@ -207,15 +207,17 @@ Friend Class FGrid
 						buff.Append("""" & DataGridView1.Rows(cnt).Cells(0).Value.ToString & """" & "," & """" & DataGridView1.Rows(cnt).Cells(1).Value.ToString & """" & vbCrLf)
 					End If
 				Next
+				' The file is written before "saved" is shown, as OK does.
+				Dim dfil As String = strExFileName
+				Dim sw As New System.IO.StreamWriter(dfil, False, System.Text.Encoding.GetEncoding(932))
+				sw.Write(buff.ToString)
+				sw.Dispose()
 				MessageBox.Show("定義ファイルを保存しました。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
 			Catch ex As Exception
 				MessageBox.Show("定義ファイルを保存できませんでした。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 			End Try
-			Dim dfil As String = strExFileName
-			Dim sw As New System.IO.StreamWriter(dfil, False, System.Text.Encoding.GetEncoding(932))
-			sw.Write(buff.ToString)
-			sw.Dispose()
 		End If
+		Me.Close()
 	End Sub
 
 	Public Sub mnuRowAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuRowAdd.Click

@@ -558,11 +558,12 @@ Err_Connect:
     '*  機能説明：
     '*　戻り値: なし
     '*==========================================================================================
-    Private Sub NewMsgOnly_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub NewMsgOnly_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles NewMsgOnly.MouseDown
         '既読メールもエクスポートするオプションが設定された場合の確認
         If NewMsgOnly.CheckState = CheckState.Unchecked Then
             ' The prompt appears only while the box is unchecked; OK checks it and Cancel leaves
-            ' it unchecked.
+            ' it unchecked. The box does not toggle itself (AutoCheck is off), so a click on a
+            ' checked box unchecks it here.
             If MessageBox.Show("未読メールのみ処理しますがよろしいですか？", _
                                 _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = DialogResult.OK Then
                 'はいの場合はそのままチェックする
@@ -571,6 +572,8 @@ Err_Connect:
                 'いいえの場合はチェックを解除する
                 NewMsgOnly.CheckState = CheckState.Unchecked
             End If
+        Else
+            NewMsgOnly.CheckState = CheckState.Unchecked
         End If
     End Sub
     '*==========================================================================================
@@ -638,25 +641,17 @@ Err_Connect:
             commandObject.Connection = connectionObject
             ' OleDb binds ? by position, so the name given to the parameter plays no part in
             ' matching.
-            commandObject.CommandText = "SELECT Count(*) FROM ConnectRule WHERE SettingName = ?;"
+            ' In edit mode (1) the row with the rule's own ID is the rule itself and does not count;
+            ' a new rule (0) or a copy (2) has no row yet, so every row with the name counts.
+            commandObject.CommandText = "SELECT Count(*) FROM ConnectRule WHERE SettingName = ? AND ID <> ?;"
             commandObject.Parameters.AddWithValue("@SettingName", SettingName.Text)
+            commandObject.Parameters.AddWithValue("@ID", If(intFRegistOpenMode = 1, CInt(Val(ID.Text)), -1))
             Dim myCount As Integer = commandObject.ExecuteScalar()  ' Get a single value from that query
             connectionObject.Close()
 
             If (myCount > 0) Then
-                ' In register mode, 0, any existing row with this name refuses. In other modes
-                ' exactly one match is accepted as the rule being edited, and two or more refuse.
-                ' For example, editing "A" with one row "A" gives 0, while registering "A" gives
-                ' 1.
-                If (intFRegistOpenMode = 0) Then '登録
-                    intResult = 1
-                Else
-                    If (myCount = 1) Then '更新
-                        intResult = 0
-                    Else
-                        intResult = 1
-                    End If
-                End If
+                ' Any other rule with this name refuses, in every mode.
+                intResult = 1
             Else
                 intResult = 0
             End If

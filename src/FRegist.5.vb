@@ -81,16 +81,19 @@ Partial Friend Class FRegist
     Private Sub MarkFld_DropDown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MarkFld.DropDown
         getMarkFld()
     End Sub
-    Private Sub mailDelete_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub mailDelete_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MailDelete.MouseDown
 
         ' The state is read before it changes, so only a change to checked asks for confirmation.
-        ' Cancel leaves it unchecked.
+        ' Cancel leaves it unchecked. The box does not toggle itself (AutoCheck is off), so a
+        ' click on a checked box unchecks it here.
         If MailDelete.CheckState = CheckState.Unchecked Then '値取得前に確認
             If MessageBox.Show("削除設定にチェックすると受信後、電子メールが削除されます。" & vbCr & "削除設定を行いますが、テストで正常に読み込めることを確認しましたか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.OK Then
                 MailDelete.CheckState = System.Windows.Forms.CheckState.Checked
             Else
                 MailDelete.CheckState = System.Windows.Forms.CheckState.Unchecked
             End If
+        Else
+            MailDelete.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
     End Sub

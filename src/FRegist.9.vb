@@ -103,11 +103,11 @@ Partial Friend Class FRegist
     ''' <summary>
     ''' ヘッダーにContent-Typeの項目が無いメールをtext/plainのメールとして処理します
     ''' </summary>
-    Private Sub ContentTypeCheck_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ContentTypeCheck_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ContentTypeCheck.MouseDown
 
         ' Confirmation is asked only when the box goes from unchecked to checked. Cancel keeps it
-        ' unchecked with Charset locked. Turning it off clears the chosen charset as well as
-        ' locking it.
+        ' unchecked with Charset locked. Turning it off (the box does not toggle itself, AutoCheck
+        ' is off) clears the chosen charset as well as locking it.
         If ContentTypeCheck.CheckState = CheckState.Unchecked Then
             If MessageBox.Show("ヘッダーにContent-Typeの項目が無いメールをtext/plainのメールとして処理しますがよろしいですか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.OK Then
                 ContentTypeCheck.CheckState = CheckState.Checked
@@ -119,6 +119,7 @@ Partial Friend Class FRegist
                 Charset.BackColor = System.Drawing.SystemColors.Control
             End If
         Else
+            ContentTypeCheck.CheckState = CheckState.Unchecked
             Charset.Text = ""
             Charset.Enabled = False
             Charset.BackColor = System.Drawing.SystemColors.Control
@@ -128,15 +129,17 @@ Partial Friend Class FRegist
     ''' <summary>
     ''' ヘッダーの項目についてメールアドレスだけを抽出するような特別な処理をする場合チェックを入れます
     ''' </summary>
-    Private Sub HeaderPickOut_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        ' Only turning extraction on needs confirmation. Turning it off has no prompt and needs no
-        ' extra handling.
+    Private Sub HeaderPickOut_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HeaderPickOut.MouseDown
+        ' Only turning extraction on needs confirmation. Turning it off has no prompt; the box does
+        ' not toggle itself (AutoCheck is off), so it is unchecked here.
         If HeaderPickOut.CheckState = CheckState.Unchecked Then
             If MessageBox.Show("ヘッダーの項目（From、To、Return-Path）についてメールアドレスだけを抽出するように特別な処理をしてよろしいですか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.OK Then
                 HeaderPickOut.CheckState = CheckState.Checked
             Else
                 HeaderPickOut.CheckState = CheckState.Unchecked
             End If
+        Else
+            HeaderPickOut.CheckState = CheckState.Unchecked
         End If
     End Sub
     ''' <summary>
