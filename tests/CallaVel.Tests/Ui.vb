@@ -7,7 +7,7 @@ Imports System.Threading
 
 Friend Module Ui
     Private host As Form
-    Private ReadOnly handlers As New Queue(Of Action(Of Form))
+    Private ReadOnly handlers As New List(Of Action(Of Form))
     Private ReadOnly answering As New HashSet(Of Form)
     ''' <summary>The text of every modal box met during the last Run, in order.</summary>
     Public ReadOnly Boxes As New List(Of String)
@@ -34,7 +34,12 @@ Friend Module Ui
 
     ''' <summary>Queues what to do with the next modal form (a MessageBox or a dialog of the program).</summary>
     Public Sub OnModal(ByVal handler As Action(Of Form))
-        handlers.Enqueue(handler)
+        handlers.Add(handler)
+    End Sub
+
+    ''' <summary>Puts a handler before those already queued.</summary>
+    Public Sub OnModalFirst(ByVal handler As Action(Of Form))
+        handlers.Insert(0, handler)
     End Sub
 
     ''' <summary>Queues answers for the next modal boxes.</summary>
@@ -70,7 +75,9 @@ Friend Module Ui
         Try
             Boxes.Add(BoxText(modal))
             If handlers.Count > 0 Then
-                handlers.Dequeue()(modal)
+                Dim handler = handlers(0)
+                handlers.RemoveAt(0)
+                handler(modal)
             Else
                 Boxes.Add("(unexpected, cancelled)")
                 modal.DialogResult = DialogResult.Cancel
