@@ -6,11 +6,12 @@ cd "$(dirname "$0")/.."
 dotnet build tests/CallaVel.Tests/CallaVel.Tests.vbproj -nologo -v q 2>&1 | grep -E "error|Build succeeded" || true
 out=tests/CallaVel.Tests/bin/Debug/net48
 [ -f "$out/CallaVel.Tests.dll" ] || { echo "0 passed, 1 failed"; exit 1; }
-for s in tests/*/start.sh; do [ -f "$s" ] && bash "$s"; done
-export HOME=$(mktemp -d) MONO_IOMAP=all
+export HOME=$(mktemp -d) MONO_IOMAP=all POP3_PORT995=1
+# SKIP_SERVERS=1 leaves the servers to whoever runs them already.
+[ -n "${SKIP_SERVERS:-}" ] || for s in tests/*/start.sh; do bash "$s"; done
 log=$(mktemp)
 (cd "$out" && timeout 3000 xvfb-run -a -s "-screen 0 1600x1200x24" mono xunit.console.exe CallaVel.Tests.dll -noshadow "$@") 2>&1 | tee "$log"
-for s in tests/*/stop.sh; do [ -f "$s" ] && bash "$s"; done
+[ -n "${SKIP_SERVERS:-}" ] || for s in tests/*/stop.sh; do bash "$s"; done
 sum=$(grep -E "Total: [0-9]+" "$log" | tail -1)
 total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$sum"); failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$sum")
 errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$sum"); skipped=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$sum")
