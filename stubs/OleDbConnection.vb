@@ -98,6 +98,8 @@ Namespace Global.System.Data.OleDb
             Dim b As New SqliteConnectionStringBuilder()
             b.DataSource = file
             b.DefaultTimeout = 30
+            ' SQLite never creates the file: a path that only MONO_IOMAP's case-insensitive lookup found fails as missing.
+            b.FailIfMissing = textDir Is Nothing AndAlso file = src
             Db = New SqliteConnection(b.ToString())
             Try
                 Db.Open()
@@ -260,8 +262,8 @@ Namespace Global.System.Data.OleDb
             End Using
         End Sub
 
-        ' Jet DDL to SQLite: Jet types become the stored vocabulary, a CREATE TABLE with no columns gets the hidden
-        ' column, and ALTER TABLE ... ADD Counter / DROP / ADD to a column-less table rebuild the table.
+        ' Jet DDL to SQLite: Jet types become the stored vocabulary (a Yes/No column stores Null as False, as Jet does),
+        ' a CREATE TABLE with no columns gets the hidden column, and ALTER TABLE ... ADD Counter / DROP / ADD to a column-less table rebuild the table.
         Friend Function Ddl(ByVal text As String) As String
             Dim m = Regex.Match(text, "^\s*CREATE\s+TABLE\s+" & Id & "\s*(?:\((.*)\))?[\s;]*$", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
             If m.Success Then
@@ -306,7 +308,7 @@ Namespace Global.System.Data.OleDb
                 Case "LONG", "INTEGER", "INT", "INTEGER4" : t = "LONG"
                 Case "SHORT", "SMALLINT", "INTEGER2" : t = "SHORT"
                 Case "BYTE", "TINYINT", "INTEGER1" : t = "BYTE"
-                Case "BIT", "YESNO", "LOGICAL", "LOGICAL1", "BOOLEAN" : t = "BIT" & If(rest.ToUpperInvariant().Contains("NULL"), "", " NOT NULL DEFAULT 0")
+                Case "BIT", "YESNO", "LOGICAL", "LOGICAL1", "BOOLEAN" : t = "BIT" & If(rest.ToUpperInvariant().Contains("NULL"), "", " NOT NULL ON CONFLICT REPLACE DEFAULT 0")
                 Case "DATETIME", "DATE", "TIME", "TIMESTAMP" : t = "DATETIME"
                 Case "CURRENCY", "MONEY" : t = "CURRENCY"
                 Case "DOUBLE", "FLOAT", "FLOAT8", "NUMBER" : t = "DOUBLE"
@@ -328,7 +330,7 @@ Namespace Global.System.Data.OleDb
                     End If
                     cols.Add("[" & n & "]")
                     defs.Add("[" & n & "] " & ty & If(r.GetInt64(4) = 0, "", If(ty = "INTEGER", " PRIMARY KEY AUTOINCREMENT", " PRIMARY KEY")) &
-                             If(r.GetInt64(2) = 0, "", " NOT NULL") & If(r.IsDBNull(3), "", " DEFAULT " & r.GetString(3)))
+                             If(r.GetInt64(2) = 0, "", If(ty = "BIT", " NOT NULL ON CONFLICT REPLACE", " NOT NULL")) & If(r.IsDBNull(3), "", " DEFAULT " & r.GetString(3)))
                 End While
             End Using
             If Not found AndAlso add Is Nothing Then Throw New InvalidOperationException("フィールド '" & drop & "' がテーブル '" & t & "' にありません。")
