@@ -111,7 +111,7 @@ Namespace Global.System.Data.OleDb
                     j = sql.IndexOf("#"c, j) + 1
                     Dim d As Date, s = sql.Substring(i + 1, j - i - 2)
                     If Not Date.TryParse(s, inv, DateTimeStyles.None, d) AndAlso Not Date.TryParse(s, d) Then Throw New InvalidOperationException("日付 #" & s & "# の構文エラーです。")
-                    sb.Append("'" & d.ToString("yyyy-MM-dd HH:mm:ss", inv) & "'")
+                    sb.Append("'" & d.ToString("yyyy/MM/dd HH:mm:ss", inv) & "'")
                 ElseIf c = "?"c Then
                     If values.Count >= pars.Count Then Throw New InvalidOperationException("1 つ以上の必要なパラメーターに値が設定されていません。")
                     sb.Append("@p" & values.Count)
@@ -137,6 +137,7 @@ Namespace Global.System.Data.OleDb
                 Dim dir = x.Groups(2).Value.Replace("\", "/").TrimEnd("/"c), file = x.Groups(3).Value.Replace("#", ".").Replace("\", "/")
                 Dim path = If(dir = "" OrElse file.Contains("/"), file, dir & "/" & file)
                 If IO.File.Exists(path) Then Throw New InvalidOperationException("テーブル '" & file & "' は既に存在します。")
+                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(path)))
                 Using w As New IO.StreamWriter(path, False, Encoding.GetEncoding(932))
                     w.NewLine = ControlChars.CrLf
                     w.WriteLine(String.Join(",", Enumerable.Range(0, r.FieldCount).Select(Function(k) """" & r.GetName(k) & """")))
@@ -189,10 +190,10 @@ Namespace Global.System.Data.OleDb
         Public Overrides Sub ResetDbType()
         End Sub
 
-        ' The value as SQLite stores it here: Yes/No as 0/1, dates as 'yyyy-MM-dd HH:mm:ss', Currency as a double.
+        ' The value as SQLite stores it here: Yes/No as 0/1, dates as 'yyyy/MM/dd HH:mm:ss' (so they compare with dates kept as text), Currency as a double.
         Friend Shared Function ToDb(ByVal v As Object) As Object
             If TypeOf v Is Boolean Then Return If(CBool(v), 1, 0)
-            If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
+            If TypeOf v Is Date Then Return CDate(v).ToString("yyyy/MM/dd HH:mm:ss", CultureInfo.InvariantCulture)
             If TypeOf v Is Decimal Then Return CDbl(v)
             If TypeOf v Is Guid OrElse TypeOf v Is Char Then Return v.ToString()
             Return If(v, DBNull.Value)

@@ -3,7 +3,7 @@
 ' Sheet1 is table Sheet1$); a Text ISAM folder is read into an in-memory database, one table per file; SQL Server and
 ' Oracle databases are SQLite files kept per server and database name in CALLAVEL_SERVER_DB_DIR
 ' (default ~/.local/share/CallaVel/servers). Stored declared types: INTEGER PRIMARY KEY AUTOINCREMENT (AutoNumber),
-' LONG, SHORT, BYTE, VARCHAR(n), MEMO, BIT (0/1), DATETIME ('yyyy-MM-dd HH:mm:ss'), CURRENCY, DOUBLE, SINGLE.
+' LONG, SHORT, BYTE, VARCHAR(n), MEMO TEXT, BIT (0/1), DATETIME ('yyyy/MM/dd HH:mm:ss'), CURRENCY, DOUBLE, SINGLE.
 Imports System.Data.Common
 Imports System.Globalization
 Imports System.Text
@@ -237,7 +237,7 @@ Namespace Global.System.Data.OleDb
                 Else
                     types(j) = "VARCHAR(255)"
                 End If
-                If types(j) = "VARCHAR(255)" AndAlso vals.Any(Function(v) v.Length > 255) Then types(j) = "MEMO"
+                If types(j) = "VARCHAR(255)" AndAlso vals.Any(Function(v) v.Length > 255) Then types(j) = "MEMO TEXT"
                 defs.Add("[" & If(String.IsNullOrEmpty(head(j)), "F" & (j + 1), head(j).Replace("]", "")) & "] " & types(j))
             Next
             Sql("CREATE TABLE [" & name & "] (" & String.Join(", ", defs) & ")").Dispose()
@@ -246,7 +246,7 @@ Namespace Global.System.Data.OleDb
                     Dim v(head.Count - 1) As Object
                     For j = 0 To v.Length - 1
                         Dim s = If(j < r.Count, r(j), Nothing)
-                        If s Is Nothing OrElse (s = "" AndAlso Not types(j).StartsWith("VARCHAR") AndAlso types(j) <> "MEMO") Then
+                        If s Is Nothing OrElse (s = "" AndAlso Not types(j).StartsWith("VARCHAR") AndAlso types(j) <> "MEMO TEXT") Then
                             v(j) = DBNull.Value
                         ElseIf types(j) = "BIT" Then
                             v(j) = Boolean.Parse(s)
@@ -302,9 +302,9 @@ Namespace Global.System.Data.OleDb
             Dim n = m.Groups(3).Value, rest = m.Groups(4).Value, t As String
             Select Case m.Groups(2).Value.ToUpperInvariant()
                 Case "COUNTER", "AUTOINCREMENT", "IDENTITY" : t = "INTEGER PRIMARY KEY AUTOINCREMENT"
-                Case "TEXT" : t = If(n = "", "MEMO", "VARCHAR(" & n & ")")
+                Case "TEXT" : t = If(n = "", "MEMO TEXT", "VARCHAR(" & n & ")")
                 Case "VARCHAR", "CHAR", "NVARCHAR", "NCHAR", "CHARACTER", "STRING", "ALPHANUMERIC" : t = "VARCHAR(" & If(n = "", "255", n) & ")"
-                Case "MEMO", "LONGTEXT", "LONGCHAR", "NOTE", "NTEXT" : t = "MEMO"
+                Case "MEMO", "LONGTEXT", "LONGCHAR", "NOTE", "NTEXT" : t = "MEMO TEXT"
                 Case "LONG", "INTEGER", "INT", "INTEGER4" : t = "LONG"
                 Case "SHORT", "SMALLINT", "INTEGER2" : t = "SHORT"
                 Case "BYTE", "TINYINT", "INTEGER1" : t = "BYTE"

@@ -6,7 +6,7 @@ cd "$(dirname "$0")/.."
 dotnet build tests/CallaVel.Tests/CallaVel.Tests.vbproj -nologo -v q 2>&1 | grep -E "error|Build succeeded" || true
 out=tests/CallaVel.Tests/bin/Debug/net48
 [ -f "$out/CallaVel.Tests.dll" ] || { echo "0 passed, 1 failed"; exit 1; }
-export HOME=$(mktemp -d) MONO_IOMAP=all POP3_PORT995=1
+export HOME=$(mktemp -d) MONO_IOMAP=all POP3_PORT995=1 LANG=ja_JP.UTF-8
 # SKIP_SERVERS=1 leaves the servers to whoever runs them already.
 [ -n "${SKIP_SERVERS:-}" ] || for s in tests/*/start.sh; do bash "$s"; done
 log=$(mktemp)

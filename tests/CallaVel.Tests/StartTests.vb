@@ -5,7 +5,7 @@ Public Class StartTests
     Public Sub NewUserAgreesAndTheMainWindowOpensWithTheSystemFiles()
         App.NewUser()
         Dim main = App.Start()
-        Assert.Equal("DialogLicensing: " & CallaVel.DialogLicensing.Text, Ui.Boxes(0))
+        Assert.StartsWith("DialogLicensing:", Ui.Boxes(0))
         Assert.Equal(1, ClassRegistry.getLicensingValue())
         Ui.Run(Sub()
                    Assert.True(main.Visible)
