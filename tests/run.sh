@@ -6,7 +6,8 @@ cd "$(dirname "$0")/.."
 dotnet build tests/CallaVel.Tests/CallaVel.Tests.vbproj -nologo -v q 2>&1 | grep -E "error|Build succeeded" || true
 out=tests/CallaVel.Tests/bin/Debug/net48
 [ -f "$out/CallaVel.Tests.dll" ] || { echo "0 passed, 1 failed"; exit 1; }
-export HOME=$(mktemp -d) MONO_IOMAP=all POP3_PORT995=1 LANG=ja_JP.UTF-8
+export HOME=$(mktemp -d) MONO_IOMAP=all LANG=ja_JP.UTF-8 POP3_PORT995=${POP3_PORT995-1}
+export POP3_DIR=${POP3_DIR:-/tmp/callavel-pop3} POP3_PORT=${POP3_PORT:-11110} POP3S_PORT=${POP3S_PORT:-11995}
 # SKIP_SERVERS=1 leaves the servers to whoever runs them already.
 [ -n "${SKIP_SERVERS:-}" ] || for s in tests/*/start.sh; do bash "$s"; done
 log=$(mktemp)

@@ -1,6 +1,6 @@
 #!/bin/bash
 # Stops the dovecot that start.sh started in DIR (default /tmp/callavel-pop3).
-DIR=${1:-/tmp/callavel-pop3}
+DIR=${1:-${POP3_DIR:-/tmp/callavel-pop3}}
 [ -f "$DIR/run/master.pid" ] || exit 0
 PID=$(cat "$DIR/run/master.pid")
 kill "$PID" 2>/dev/null
