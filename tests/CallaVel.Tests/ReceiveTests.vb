@@ -1,0 +1,101 @@
+Imports System.IO
+Imports System.Text
+Imports Mono.Data.Sqlite
+Imports CallaVel
+
+' Shared setup of the receive and mailbox tests: a new user with the main form open, the test
+' dovecot's mailbox (POP3_DIR, POP3_PORT; user alice / secret) holding the mails a test puts there,
+' rules inserted into the user's bppRule.nbs, and the target Access file made in the stand-in's
+' storage (plain SQLite with the stored types named in stubs/OleDbConnection.vb).
+Friend Module Rx
+    Public ReadOnly Box As String = Path.Combine(If(Environment.GetEnvironmentVariable("POP3_DIR"), "/tmp/callavel-pop3"), "mail", "alice")
+    Public ReadOnly Port As String = If(Environment.GetEnvironmentVariable("POP3_PORT"), "11110")
+    Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "callavel-rx")
+    Public ReadOnly Target As String = Path.Combine(Work, "target.accdb")
+    Public ReadOnly RuleFile As String = Path.Combine(App.UserData, "bppRule.nbs")
+    Public ReadOnly LogFile As String = Path.Combine(App.UserData, "bppLog.nbs")
+    Private seq As Integer
+
+    ''' <summary>New user with the main form open, an empty mailbox and work folder, the target file made by ddl.</summary>
+    Public Function Setup(ByVal ddl As String) As F_Calvibex
+        autoConnectMode = 0
+        App.NewUser()
+        Dim main = App.Start()
+        For Each f In Directory.GetFiles(Box, "*", SearchOption.AllDirectories).Where(Function(x) Not Path.GetFileName(x).StartsWith("dovecot"))
+            File.Delete(f)
+        Next
+        If Directory.Exists(Work) Then Directory.Delete(Work, True)
+        Directory.CreateDirectory(Work)
+        Rows(Target, ddl)
+        Return main
+    End Function
+
+    ''' <summary>Puts mails (LF line ends become CRLF) into the mailbox in this order, encoded by enc (UTF-8 if Nothing).</summary>
+    Public Sub Put(ByVal enc As Encoding, ByVal ParamArray mails As String())
+        For Each m In mails
+            seq += 1
+            File.WriteAllBytes(Path.Combine(Box, "new", String.Format("{0:D10}.M{0}.test", seq)), If(enc, Encoding.UTF8).GetBytes(m.Replace(vbLf, vbCrLf)))
+        Next
+    End Sub
+
+    ''' <summary>A mail with the given header lines (Subject first) and body.</summary>
+    Public Function Mail(ByVal subject As String, ByVal body As String, Optional ByVal headers As String = "Content-Type: text/plain; charset=utf-8" & vbLf & "Content-Transfer-Encoding: 8bit") As String
+        Return "From: Taro <taro@example.com>" & vbLf & "To: orders@example.com" & vbLf & "Subject: " & subject & vbLf &
+            "Date: Tue, 05 Mar 2024 10:00:00 +0900" & vbLf & "Message-ID: <" & subject.GetHashCode() & "@example.com>" & vbLf &
+            headers & vbLf & vbLf & body & vbLf
+    End Function
+
+    ''' <summary>Inserts a valid POP3 rule for alice into the user's rule file: TableMode 1, separator ':', all subjects, target table T; pairs of column name and value override. Returns its ID.</summary>
+    Public Function Rule(ByVal ParamArray pairs As Object()) As Integer
+        CryptFlag = "Pass"
+        Cryptogram.Encrypt("secret")
+        Dim v As New Dictionary(Of String, Object) From {{"SettingName", "受信1"}, {"Validity", 1}, {"Pop3Server", "127.0.0.1"},
+            {"Pop3Account", "alice"}, {"Pop3Password", CryptPasswd}, {"POP3Port", Port}, {"FileName", Target}, {"TableName", "T"},
+            {"TableMode", 1}, {"Separator", 1}, {"SubjectMode", 2}, {"dbFileType", 1}}
+        For i = 0 To pairs.Length - 1 Step 2
+            v(CStr(pairs(i))) = pairs(i + 1)
+        Next
+        Return CInt(Rows(RuleFile, "INSERT INTO ConnectRule (" & String.Join(",", v.Keys) & ") VALUES (" & String.Join(",", v.Keys.Select(Function(k) "?")) & "); SELECT last_insert_rowid()", v.Values.ToArray()))
+    End Function
+
+    ''' <summary>Runs SQL on a stand-in file and returns the rows as "a,b|c,d" (the first column of the first row for a scalar use).</summary>
+    Public Function Rows(ByVal file As String, ByVal text As String, ByVal ParamArray args As Object()) As String
+        Using cn As New SqliteConnection("Data Source=" & file), cmd = cn.CreateCommand()
+            cn.Open()
+            cmd.CommandText = text
+            For Each a In args
+                cmd.Parameters.Add(New SqliteParameter With {.Value = a})
+            Next
+            Dim found As New List(Of String)
+            Using r = cmd.ExecuteReader()
+                Do
+                    While r.Read()
+                        found.Add(String.Join(",", Enumerable.Range(0, r.FieldCount).Select(Function(i) If(r.GetDataTypeName(i) = "DATETIME" AndAlso Not r.IsDBNull(i), r.GetString(i), Convert.ToString(r.GetValue(i))))))
+                    End While
+                Loop While r.NextResult()
+            End Using
+            Return String.Join("|", found)
+        End Using
+    End Function
+
+    ''' <summary>The number of mails left on the server.</summary>
+    Public Function Kept() As Integer
+        Return Directory.GetFiles(Path.Combine(Box, "cur")).Length + Directory.GetFiles(Path.Combine(Box, "new")).Length
+    End Function
+End Module
+
+Public Class ReceiveTests
+    Private Const Orders As String = "CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), [Date] DATETIME, Name VARCHAR(50), Qty LONG, Comment MEMO TEXT)"
+
+    <Fact>
+    Public Sub ReceiveNowStoresEachMailAndLogsIt()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田" & vbLf & "Qty: 3" & vbLf & "Comment: 一行目" & vbLf & "二行目"), Mail("注文2", "Name: 佐藤" & vbLf & "Qty: 5"))
+        Rule()
+        Ui.Run(Sub() Ui.Click(main, "ToolStripButton1"))
+        Assert.Equal("1,注文1,2024/03/05 10:00:00,山田,3,一行目" & vbLf & "二行目|2,注文2,2024/03/05 10:00:00,佐藤,5,", Rows(Target, "SELECT * FROM T"))
+        Assert.Equal("1,0,注文1|2,0,注文2", Rows(LogFile, "SELECT MailNo,ErrorCode,HeaderSubject FROM receiveLog"))
+        Assert.Equal("受信処理を開始しました。,0|2通正常処理。,2", Rows(LogFile, "SELECT Result,rtnOK FROM eventLog"))
+        Ui.Run(Sub() Assert.Equal(2, main.ReceiveMailList.Items.Count))
+    End Sub
+End Class
