@@ -20,6 +20,9 @@ Namespace Global.ADODB
         Public Property Charset As String = "Unicode"
         ' Called by Flush, so that a CDO body part takes what was written into its content stream.
         Friend Flushed As Action(Of Stream)
+        ' Text decoded past a partial ReadText, returned first by the next one, so that a stateful
+        ' charset (iso-2022-jp) keeps its shift state.
+        Private pending As String = ""
 
         Public Property Position As Integer
             Get
@@ -27,6 +30,7 @@ Namespace Global.ADODB
             End Get
             Set(value As Integer)
                 buffer.Position = value
+                pending = ""
             End Set
         End Property
 
@@ -49,15 +53,16 @@ Namespace Global.ADODB
             Write(Encoding.GetEncoding(Charset).GetBytes(Data))
         End Sub
 
-        ' NumChars -1 reads the rest; otherwise at most that many characters, and Position moves past them.
+        ' NumChars -1 reads the rest; otherwise at most that many characters, the rest being kept for the next read.
         Public Function ReadText(Optional ByVal NumChars As Integer = -1) As String
             Dim enc As Encoding = Encoding.GetEncoding(Charset)
             Dim rest(CInt(buffer.Length - buffer.Position) - 1) As Byte
             buffer.Read(rest, 0, rest.Length)
-            Dim text As String = enc.GetString(rest)
+            Dim text As String = pending & enc.GetString(rest)
+            pending = ""
             If NumChars >= 0 AndAlso NumChars < text.Length Then
+                pending = text.Substring(NumChars)
                 text = text.Substring(0, NumChars)
-                buffer.Position -= rest.Length - enc.GetByteCount(text)
             End If
             Return text
         End Function
