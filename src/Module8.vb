@@ -149,8 +149,9 @@ Module Module8
             '*********************************************************************** QP　2
 
             If dataSubject(0).ToLower.StartsWith("=?utf-8?q?=") AndAlso
-                dataSubject(0).EndsWith("?=" & vbCrLf) = False Then
+                dataSubject(0).IndexOf("?=", 11) = -1 Then
                 '"=?utf-8?q?=~" で始まっていて "?=改行" で終わらない場合
+                tmpQP = tmpHeader.IndexOf("=?", intSubject)
                 ep(0) = tmpHeader.IndexOf("?=" & vbCrLf, intSubject) + 2
                 ' ep(0) lies two characters past the first "?=" followed by CRLF. The span
                 ' therefore keeps the closing "?=", and the folded lines in between are joined
@@ -227,7 +228,7 @@ Base64_Pass:
 
                 ElseIf tmpQP >= 0 Then
 
-                    tmpSubject = tmpSubject & DecodeQPCharset(dataSubject(i).Substring(tmpQP + CStype, dataSubject(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet)
+                    tmpSubject = tmpSubject & DecodeQPCharset(dataSubject(i).Substring(tmpQP + CStype, dataSubject(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet) & dataSubject(i).Substring(dataSubject(i).IndexOf("?=", tmpQP + CStype) + 2).Trim()
 
                     dataSubject(i) = tmpSubject.Replace(vbCrLf, "")
 
@@ -410,9 +411,10 @@ Base64_Pass:
             '*********************************************************************** QP　2
 
             If dataFrom(0).ToLower.StartsWith("=?utf-8?q?=") AndAlso
-                dataFrom(0).EndsWith("?=" & vbCrLf) = False Then
+                dataFrom(0).IndexOf("?=", 11) = -1 Then
                 '"=?utf-8?q?=~" で始まっていて "?=改行" で終わらない場合
                 'Fwmailのtoのように次行と連結する場合があるので
+                tmpQP = tmpHeader.IndexOf("=?", intFrom)
                 ep(0) = tmpHeader.IndexOf("?=" & vbCrLf, intFrom) + 2
                 dataFrom(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
 
@@ -478,7 +480,7 @@ Base64_Pass:
 
                 ElseIf tmpQP >= 0 Then
 
-                    tmpFrom = tmpFrom & DecodeQPCharset(dataFrom(i).Substring(tmpQP + CStype, dataFrom(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet)
+                    tmpFrom = tmpFrom & DecodeQPCharset(dataFrom(i).Substring(tmpQP + CStype, dataFrom(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet) & dataFrom(i).Substring(dataFrom(i).IndexOf("?=", tmpQP + CStype) + 2).Trim()
 
                     dataFrom(i) = tmpFrom.Replace(vbCrLf, "")
                 Else
@@ -599,9 +601,10 @@ Base64_Pass:
         '*********************************************************************** QP　2
 
         If dataTo(0).ToLower.StartsWith("=?utf-8?q?=") AndAlso
-            dataTo(0).EndsWith("?=" & vbCrLf) = False Then
+            dataTo(0).IndexOf("?=", 11) = -1 Then
             '"=?utf-8?q?=~" で始まっていて "?=改行" で終わらない場合
             'Fwmailのtoのように次行と連結する場合があるので
+            tmpQP = tmpHeader.IndexOf("=?", intTo)
             ep(0) = tmpHeader.IndexOf("?=" & vbCrLf, intTo) + 2
             dataTo(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
 
@@ -675,7 +678,7 @@ Base64_Pass:
                 'イメージ
                 'To：アイウエオ =?CharSet?Q?QUOTEDPRINTABLE?= 行の終わり
 
-                tmpTo = tmpTo & DecodeQPCharset(dataTo(i).Substring(tmpQP + CStype, dataTo(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet)
+                tmpTo = tmpTo & DecodeQPCharset(dataTo(i).Substring(tmpQP + CStype, dataTo(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet) & dataTo(i).Substring(dataTo(i).IndexOf("?=", tmpQP + CStype) + 2).Trim()
 
                 dataTo(i) = tmpTo.Replace(vbCrLf, "")
             Else
@@ -786,9 +789,10 @@ Base64_Pass:
         '*********************************************************************** QP　2
 
         If dataTo(0).ToLower.StartsWith("=?utf-8?q?=") AndAlso
-            dataTo(0).EndsWith("?=" & vbCrLf) = False Then
+            dataTo(0).IndexOf("?=", 11) = -1 Then
             '"=?utf-8?q?=~" で始まっていて "?=改行" で終わらない場合
             'Fwmailのtoのように次行と連結する場合があるので
+            tmpQP = tmpHeader.IndexOf("=?", intTo)
             ep(0) = tmpHeader.IndexOf("?=" & vbCrLf, intTo) + 2
             dataTo(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
 
@@ -862,7 +866,7 @@ Base64_Pass:
                 'イメージ
                 'Reply-To：アイウエオ =?CharSet?Q?QUOTEDPRINTABLE?= 行の終わり
 
-                tmpTo = tmpTo & DecodeQPCharset(dataTo(i).Substring(tmpQP + CStype, dataTo(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet)
+                tmpTo = tmpTo & DecodeQPCharset(dataTo(i).Substring(tmpQP + CStype, dataTo(i).IndexOf("?=", tmpQP + CStype) - (tmpQP + CStype)), CharSet) & dataTo(i).Substring(dataTo(i).IndexOf("?=", tmpQP + CStype) + 2).Trim()
 
                 dataTo(i) = tmpTo.Replace(vbCrLf, "")
             Else
@@ -1037,7 +1041,7 @@ Base64_Pass:
     End Function
 
     ''' <summary>
-    ''' The quoted-printable bytes are always decoded as UTF-8 first. An unknown strCharset makes
+    ''' The quoted-printable bytes are decoded with strCharset. An unknown strCharset makes
     ''' getCodePage return -1, and Encoding.GetEncoding throws for it.
     ''' </summary>
     Public Function DecodeQPCharset(ByVal qp As String, ByVal strCharset As String)
@@ -1053,7 +1057,7 @@ Base64_Pass:
                 .Flush()
             End With
 
-            .Charset = "UTF-8"
+            .Charset = strCharset
             Dim rs = .GetDecodedContentStream
             tmp = rs.ReadText(1)
             ' ReadText(1) takes a single character, so a leading byte order mark is dropped

@@ -689,11 +689,11 @@ Partial Module Module_Main
 
                         ' The whole message was first decoded as UTF-8 so CheckCharset could read
                         ' its header. For cp932, shift_jis or no declared charset, the raw bytes
-                        ' are decoded again with Encoding.Default, the system ANSI code page. That
-                        ' matches those charsets only where the system code page is 932.
+                        ' are decoded again with code page 932, the ANSI code page of the Japanese
+                        ' Windows the program was written for (Encoding.Default elsewhere).
                         Select Case CheckCharset(strTmp).ToLower()
                             Case "cp932", "shift_jis", ""
-                                strTmp = Encoding.Default.GetString(tmpByte)
+                                strTmp = Encoding.GetEncoding(932).GetString(tmpByte)
                         End Select
 
                         'Mimeヘッダ項目を読み込む
@@ -1505,7 +1505,7 @@ Partial Module Module_Main
                         ' the whole RETR response, including the status line and terminator.
                         Select Case CheckCharset(strTmp).ToLower()
                             Case "cp932", "shift_jis", ""
-                                strTmp = Encoding.Default.GetString(tmpByte)
+                                strTmp = Encoding.GetEncoding(932).GetString(tmpByte)
                         End Select
 
                         'Mimeヘッダ項目を読み込む

@@ -98,4 +98,47 @@ Public Class ReceiveTests
         Assert.Equal("受信処理を開始しました。,0|2通正常処理。,2", Rows(LogFile, "SELECT Result,rtnOK FROM eventLog"))
         Ui.Run(Sub() Assert.Equal(2, main.ReceiveMailList.Items.Count))
     End Sub
+
+    <Theory>
+    <InlineData(1, "Name: 山田")>
+    <InlineData(2, "Name; 山田")>
+    <InlineData(3, "Name= 山田")>
+    <InlineData(4, "Name- 山田")>
+    <InlineData(5, "[Name]山田")>
+    <InlineData(11, "Name：山田")>
+    <InlineData(12, "Name；山田")>
+    <InlineData(13, "Name＝山田")>
+    <InlineData(14, "Name－山田")>
+    <InlineData(15, "［Name］山田")>
+    <InlineData(21, "【Name】 山田")>
+    Public Sub EachSeparatorSplitsLabelAndValue(ByVal separator As Integer, ByVal line As String)
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), Qty LONG)")
+        Put(Nothing, Mail("s", "Qty 9" & vbLf & line))
+        Rule("Separator", separator)
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("1,山田,", Rows(Target, "SELECT * FROM T"))
+    End Sub
+
+    <Theory>
+    <InlineData("utf-8", "8bit", "B")>
+    <InlineData("utf-8", "base64", "Q")>
+    <InlineData("utf-8", "quoted-printable", "B")>
+    <InlineData("iso-2022-jp", "7bit", "B")>
+    <InlineData("iso-2022-jp", "base64", "Q")>
+    <InlineData("shift_jis", "8bit", "B")>
+    <InlineData("shift_jis", "base64", "B")>
+    <InlineData("shift_jis", "quoted-printable", "Q")>
+    Public Sub EachCharsetAndTransferEncodingIsDecoded(ByVal charset As String, ByVal cte As String, ByVal word As String)
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), [From] VARCHAR(255), Name VARCHAR(50))")
+        Dim enc = Encoding.GetEncoding(charset)
+        Dim qp = Function(b As Byte()) String.Concat(b.Select(Function(x) If(x > 32 AndAlso x < 127 AndAlso x <> 61 AndAlso x <> 63 AndAlso x <> 95, ChrW(x).ToString(), "=" & x.ToString("X2"))))
+        Dim ew = Function(t As String) "=?" & charset & "?" & word & "?" & If(word = "B", Convert.ToBase64String(enc.GetBytes(t)), qp(enc.GetBytes(t))) & "?="
+        Dim body = "Name: 山田太郎"
+        If cte = "base64" Then body = Convert.ToBase64String(enc.GetBytes(body))
+        If cte = "quoted-printable" Then body = qp(enc.GetBytes(body)).Replace("=20", " ")
+        Put(enc, Mail(ew("注文です"), body, "Content-Type: text/plain; charset=" & charset & vbLf & "Content-Transfer-Encoding: " & cte).Replace("Taro <", ew("山田") & " <"))
+        Rule()
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("1,注文です,山田<taro@example.com>,山田太郎", Rows(Target, "SELECT * FROM T"))
+    End Sub
 End Class
