@@ -141,4 +141,44 @@ Public Class ReceiveTests
         Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
         Assert.Equal("1,注文です,山田<taro@example.com>,山田太郎", Rows(Target, "SELECT * FROM T"))
     End Sub
+
+    <Fact>
+    Public Sub DefinitionFileMapsLabelsToColumns()
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), 氏名 VARCHAR(50), Qty LONG)")
+        Dim def = Path.Combine(Work, "def.csv")
+        File.WriteAllText(def, """Subject:"",""Subject""" & vbCrLf & """お名前："",""氏名""" & vbCrLf & """数量："",""Qty""" & vbCrLf)
+        Put(Nothing, Mail("注文", "お名前：山田" & vbLf & "数量：4"))
+        Rule("TableMode", 2, "ExcelFileName", def)
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("1,注文,山田,4", Rows(Target, "SELECT * FROM T"))
+    End Sub
+
+    <Fact>
+    Public Sub HeaderColumnsAndTheWholeBodyGoToTheirFields()
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), [From] VARCHAR(255), [To] VARCHAR(255), Body MEMO TEXT)")
+        Put(Nothing, Mail("問い合わせ", "一行目" & vbLf & "二行目"))
+        Rule("TableMode", 3, "MessageFld", "Body")
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("1,問い合わせ,Taro <taro@example.com>,orders@example.com,一行目" & vbCrLf & "二行目", Rows(Target, "SELECT * FROM T").TrimEnd())
+    End Sub
+
+    <Theory>
+    <InlineData(0, "A001,1|A002,0|A003,1|taro@example.com,0")>
+    <InlineData(2, "A001,0|A002,0|A003,0|taro@example.com,1")>
+    Public Sub CollationMarksTheRowsTheMailNames(ByVal collateType As Integer, ByVal marked As String)
+        Dim main = Setup("CREATE TABLE T (Code VARCHAR(50), Mark LONG); INSERT INTO T VALUES ('A001',0),('A002',0),('A003',0),('taro@example.com',0)")
+        Put(Nothing, Mail("照合1", "A001"), Mail("照合2", "A003"))
+        Rule("TableMode", 4, "CollateType", collateType, "CollateFld", "Code", "MarkFld", "Mark")
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal(marked, Rows(Target, "SELECT * FROM T"))
+    End Sub
+
+    <Fact>
+    Public Sub HeaderPickOutKeepsAddressesAndJapanTime()
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, [From] VARCHAR(255), [Date] DATETIME, Name VARCHAR(50))")
+        Put(Nothing, Mail("s", "Name: 山田").Replace("+0900", "+0000"))
+        Rule("HeaderPickOut", 1)
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("1,taro@example.com,2024/03/05 19:00:00,山田", Rows(Target, "SELECT * FROM T"))
+    End Sub
 End Class
