@@ -139,9 +139,10 @@ Partial Module Module_Main
                             End If
                         End If
 
-                    ElseIf ctmp = "text/plain" Then
+                    ElseIf ctmp = "text/plain" AndAlso getDisposition(tmpPart(iCount), tmpPart(iCount).ToLower) <> "attachment" Then
                         ' A top-level text/plain part does not update AllHeader, which keeps the
-                        ' value set earlier (tmp at first).
+                        ' value set earlier (tmp at first). A text/plain attachment goes to
+                        ' PartDecode below, so it is saved instead of replacing the body.
                         AllBoby = tmpPart(iCount).Substring(tmpPart(iCount).IndexOf(vbCrLf & vbCrLf) + 4)
                         SaveFileTemp = tmp & tmpPart(iCount)
                     Else

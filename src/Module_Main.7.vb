@@ -78,10 +78,10 @@ Partial Module Module_Main
                                 If c = 0 Then
                                     Dim sw As New IO.StreamWriter(strAttachFolder & strFID & wAttachFileName, False, utf8Enc)
                                     Dim wByt() As Byte = System.Convert.FromBase64String(wBody)
-                                    ' The bytes are read with the system ANSI code page and
-                                    ' rewritten as Shift-JIS. The declared charset is not used
-                                    ' here.
-                                    sw.Write(System.Text.Encoding.Default.GetString(wByt))
+                                    ' The bytes are read with code page 932, the ANSI code page of
+                                    ' the Japanese Windows the program was written for, and
+                                    ' rewritten as Shift-JIS. The declared charset is not used here.
+                                    sw.Write(System.Text.Encoding.GetEncoding(932).GetString(wByt))
                                     sw.Close()
                                 End If
                                 For i = 0 To 4
@@ -226,7 +226,7 @@ Partial Module Module_Main
                         If c = 0 Then
                             Dim sw As New IO.StreamWriter(strAttachFolder & strFID & wAttachFileName, False, utf8Enc)
                             Dim wByt() As Byte = System.Convert.FromBase64String(wBody)
-                            sw.Write(System.Text.Encoding.Default.GetString(wByt))
+                            sw.Write(System.Text.Encoding.GetEncoding(932).GetString(wByt))
                             sw.Close()
                         End If
                         For i = 0 To 4

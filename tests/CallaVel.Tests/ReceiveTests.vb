@@ -181,4 +181,39 @@ Public Class ReceiveTests
         Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
         Assert.Equal("1,taro@example.com,2024/03/05 19:00:00,山田", Rows(Target, "SELECT * FROM T"))
     End Sub
+
+    <Fact>
+    Public Sub SubTableRowsAreLinkedToTheirParents()
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
+            "CREATE TABLE S1 (Item VARCHAR(50), Qty LONG, OrderID LONG, ID INTEGER PRIMARY KEY AUTOINCREMENT);" &
+            "CREATE TABLE S2 (Note VARCHAR(50), Origin VARCHAR(50), S1ID LONG)")
+        File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf & """数量："",""Qty""" & vbCrLf)
+        File.WriteAllText(Path.Combine(Work, "s2.csv"), """備考："",""Note""" & vbCrLf & """産地："",""Origin""" & vbCrLf)
+        Put(Nothing, Mail("注文", "Name: 山田" & vbLf & "品名：りんご" & vbLf & "数量：2" & vbLf & "備考：赤い" & vbLf & "産地：青森" & vbLf &
+                                  "品名：みかん" & vbLf & "数量：5" & vbLf & "備考：甘い" & vbLf & "産地：愛媛"))
+        Rule("subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "S1", "subLinkName", "ID", "mainLinkName", "OrderID",
+             "subTableFlag2", 1, "subExcelFileName2", Path.Combine(Work, "s2.csv"), "subTableName2", "S2", "subTable2LinkName", "ID", "subTable1LinkName", "S1ID")
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("1,山田", Rows(Target, "SELECT * FROM T"))
+        Assert.Equal("りんご,2,1,1|みかん,5,1,2", Rows(Target, "SELECT * FROM S1"))
+        Assert.Equal("赤い,青森,1|甘い,愛媛,2", Rows(Target, "SELECT * FROM S2"))
+    End Sub
+
+    <Fact>
+    Public Sub AttachmentsAreSavedAndTheirPathsStored()
+        Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), File1 VARCHAR(255), File2 VARCHAR(255))")
+        Dim part = Function(type As String, name As String, b64 As String) "--b1" & vbLf & "Content-Type: " & type & "; name=""" & name & """" & vbLf &
+            "Content-Disposition: attachment; filename=""" & name & """" & vbLf & "Content-Transfer-Encoding: base64" & vbLf & vbLf & b64 & vbLf
+        Put(Nothing, Mail("添付", "--b1" & vbLf & "Content-Type: text/plain; charset=utf-8" & vbLf & "Content-Transfer-Encoding: 8bit" & vbLf & vbLf & "Name: 山田" & vbLf &
+            part("application/octet-stream", "a.bin", "AAECAw==") & part("text/plain; charset=shift_jis", "memo.txt", Convert.ToBase64String(Encoding.GetEncoding(932).GetBytes("添付です"))) & "--b1--",
+            "Content-Type: multipart/mixed; boundary=""b1"""))
+        Rule("AttachFolder", Path.Combine(Work, "att"), "AttachField1", "File1", "AttachField2", "File2")
+        Directory.CreateDirectory(Path.Combine(Work, "att"))
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Dim row = Rows(Target, "SELECT * FROM T").Split(","c)
+        Assert.Equal("山田", row(1))
+        Assert.Equal(New Byte() {0, 1, 2, 3}, File.ReadAllBytes(row(2)))
+        Assert.EndsWith("a.bin", row(2))
+        Assert.Equal("添付です", File.ReadAllText(row(3), Encoding.GetEncoding(932)))
+    End Sub
 End Class
