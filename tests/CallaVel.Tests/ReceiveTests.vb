@@ -216,4 +216,83 @@ Public Class ReceiveTests
         Assert.EndsWith("a.bin", row(2))
         Assert.Equal("添付です", File.ReadAllText(row(3), Encoding.GetEncoding(932)))
     End Sub
+
+    <Theory>
+    <InlineData(1, 0, "method=APOP")>
+    <InlineData(0, 1, "TLS")>
+    Public Sub ApopAndSslLoginAsTheRuleSays(ByVal apop As Integer, ByVal ssl As Integer, ByVal logged As String)
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"))
+        Rule("Apop", apop, "POPSSL", ssl, "POP3Port", If(ssl = 1, "995", Port), "Pop3Server", If(ssl = 1, "localhost", "127.0.0.1"))
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("注文1,山田", Rows(Target, "SELECT Subject, Name FROM T"))
+        Assert.Contains(logged, File.ReadAllLines(Path.Combine(Box, "..", "..", "dovecot.log")).Last(Function(l) l.Contains("Login: user=<alice>")))
+    End Sub
+
+    <Fact>
+    Public Sub NewMailOnlyReadsWhatTheLastRunDidNotRead()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"), Mail("注文2", "Name: 佐藤"))
+        Rule("NewMsgOnly", 1)
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Put(Nothing, Mail("注文3", "Name: 鈴木"))
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal("注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T"))
+        Assert.Equal("2通正常処理。|1通正常処理。|メールボックスに未読メールがありません。", Rows(LogFile, "SELECT Result FROM eventLog WHERE rtnOK>0 OR Result LIKE 'メール%'"))
+    End Sub
+
+    <Fact>
+    Public Sub StoredMailIsDeletedOnTheServer()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"), Mail("注文2", "Name: 佐藤"))
+        Rule("MailDelete", 1)
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal(0, Kept())
+        Assert.Equal("2通正常処理。2通削除。,2,0", Rows(LogFile, "SELECT Result,delOK,delNG FROM eventLog WHERE rtnOK>0"))
+    End Sub
+
+    <Theory>
+    <InlineData(0, "注文1|ご注文2")>
+    <InlineData(1, "注文1")>
+    <InlineData(2, "注文1|ご注文2|問合せ")>
+    Public Sub SubjectFilterChoosesTheMails(ByVal mode As Integer, ByVal stored As String)
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"), Mail("ご注文2", "Name: 佐藤"), Mail("問合せ", "Name: 鈴木"))
+        Rule("SubjectMode", mode, "MailSubject", If(mode = 0, "注文", "注文1"))
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Equal(stored, Rows(Target, "SELECT Subject FROM T"))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedMailIsLoggedAndReportedBySmtp()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田" & vbLf & "Qty: 三"), Mail("注文2", "Name: 佐藤"))
+        Using smtp = netDumbster.smtp.SimpleSmtpServer.Start()
+            Rule("SendErrorMail", 1, "FromAddress", "callavel@example.com", "ToAddress", "admin@example.com", "SMTPServer", "127.0.0.1",
+                 "SMTPPort", smtp.Configuration.Port, "SMTPAuth", 1, "SMTPAccount", "callavel", "SMTPPasswd", CryptPasswd)
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Equal("注文1,山田,|注文2,佐藤,", Rows(Target, "SELECT Subject, Name, Qty FROM T"))
+            Assert.Equal("-103,注文1", Rows(LogFile, "SELECT ErrorCode, subject FROM errorLog"))
+            Assert.Equal("1,-103|2,0", Rows(LogFile, "SELECT MailNo, ErrorCode FROM receiveLog"))
+            Assert.Equal("1通正常処理。1通エラー。", Rows(LogFile, "SELECT Result FROM eventLog WHERE rtnNG>0"))
+            Dim sent = smtp.ReceivedEmail.Single()
+            Assert.Equal("admin@example.com", sent.ToAddresses.Single().Address)
+            Assert.Equal("[ERROR] PeltaVoの受信処理でエラーが発生しました。", sent.Subject)
+            Assert.EndsWith("-103, 2024/03/05 10:00:00, Taro <taro@example.com>, 注文1, orders@example.com", Encoding.UTF8.GetString(Convert.FromBase64String(sent.Data.Substring(sent.Data.IndexOf(vbCrLf & vbCrLf)).Replace(vbCrLf, ""))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMissingTargetFileStopsTheRuleWithAMessage()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"))
+        Rule("FileName", Path.Combine(Work, "none.accdb"))
+        Ui.Answer(DialogResult.OK)
+        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Assert.Contains("none.accdb", Ui.Boxes(0))
+        Assert.Equal("データベースファイルが存在しない可能性があります。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=2"))
+        Assert.Equal(1, Kept())
+        Ui.Run(Sub() Assert.True(main.mnuMailGet.Enabled))
+    End Sub
 End Class
