@@ -194,6 +194,7 @@ Friend Class FLookDbMnu
             Dim rd As OleDbDataReader
             Cm.CommandText = "SELECT * FROM ConnectRule ORDER BY SettingName ASC;"
             rd = Cm.ExecuteReader()
+            TargetSetting.Items.Clear() ' the form is shown again on each open
             Do While rd.Read
                 Dim SettingName As String
                 SettingName = rd("SettingName").ToString
@@ -247,6 +248,7 @@ Friend Class FLookDbMnu
             Cn.ConnectionString = setConnString(info1.Text, info1.Text, info2.Text, tmpUid.Text, tmpPass.Text)
 
             Cn.Open()
+            TargetField.Items.Clear() ' only the fields of the chosen table
             Select Case dbFileTypeFlag
                 Case 0, 1, 20, 21, 30, 40
                     Cm = New OleDbCommand("SELECT * FROM " & TargetTable.Text, Cn)

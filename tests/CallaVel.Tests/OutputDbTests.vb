@@ -1,0 +1,166 @@
+Imports System.IO
+Imports System.Text
+Imports Mono.Data.Sqlite
+
+' ファイル > データベース出力閲覧 (FLookDbMnu and the forms it opens) on a rule that writes into an Access table.
+Public Class OutputDbTests
+    Private Shared ReadOnly Target As String = Path.Combine(Path.GetTempPath(), "outdb-target.accdb")
+    Private main As CallaVel.F_Calvibex
+
+    ' A new user whose rule "out" writes into Orders of an Access file holding five rows.
+    Public Sub New()
+        App.NewUser()
+        main = App.Start()
+        File.Delete(Target)
+        Db.Sql(Target, "CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), Sent BIT NOT NULL ON CONFLICT REPLACE DEFAULT 0)",
+               "INSERT INTO Orders (Name, Sent) VALUES (' a ', 1), ('b', 0), ('b', 1), ('b', 0), ('c', 1)")
+        Db.Sql(CallaVel.Module_Main.defNbitFile.Replace("\", "/"), "INSERT INTO ConnectRule (SettingName, dbFileType, FileName, TableName) VALUES ('out', 1, '" & Target & "', 'Orders')")
+    End Sub
+
+    ' Opens the menu from the main form, chooses the rule, its table and the field as a user does, runs act on it and
+    ' closes it; the handlers queued before answer what act opens.
+    Private Sub Open(ByVal field As String, ByVal act As Action(Of Form))
+        Ui.OnModalFirst(Sub(m) Db.Later(m, Sub()
+                                                Ui.Ctl(Of ComboBox)(m, "TargetSetting").SelectedItem = "out"
+                                                Ui.Ctl(Of ComboBox)(m, "TargetTable").SelectedIndex = 0
+                                                Dim fields = Ui.Ctl(Of ComboBox)(m, "TargetField")
+                                                fields.DroppedDown = True
+                                                fields.DroppedDown = False
+                                                fields.SelectedItem = field
+                                                act(m)
+                                                Ui.Click(m, "Cancel")
+                                            End Sub))
+        Db.Menu(main, "mnuLookdb")
+    End Sub
+
+    Private Function Ids() As String
+        Return Db.Query(Target, "SELECT group_concat(ID) FROM (SELECT ID FROM Orders ORDER BY ID)")
+    End Function
+
+    ' Deletes the grid's current row, then all the form shows, each confirmed.
+    Private Sub DeleteOneThenAll(ByVal f As Form, ByVal one As String, ByVal gridRows As Integer, ByVal idsAfterOne As String)
+        Assert.Equal(gridRows, Ui.Ctl(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+        Ui.Click(f, one)
+        Assert.Equal(idsAfterOne, Ids())
+        Ui.Click(f, "mnuAllDel")
+        Ui.Click(f, "mnuExit")
+    End Sub
+
+    <Fact>
+    Public Sub MenuListsRulesAndShowsTheTableAndFieldsOfTheChosenOne()
+        Open("Sent", Sub(m)
+                         Assert.Equal({"Orders"}, Ui.Ctl(Of ComboBox)(m, "TargetTable").Items.Cast(Of String))
+                         Assert.Equal(Target, Ui.Ctl(Of Label)(m, "info1").Text)
+                         Assert.Equal({"ID", "Name", "Sent"}, Ui.Ctl(Of ComboBox)(m, "TargetField").Items.Cast(Of String))
+                     End Sub)
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "FLookDbMnu")
+    End Sub
+
+    <Fact>
+    Public Sub AllRowsAreShownAndTheSelectedRowThenAllRowsAreDeleted()
+        Ui.OnModal(Sub(f) Db.Later(f, Sub()
+                                          Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                                          grid.CurrentCell = grid.Rows(1).Cells(0)
+                                          DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5")
+                                      End Sub))
+        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        Open("", Sub(m) Ui.Click(m, "LookDb"))
+        Assert.Equal("", Ids())
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateRowsOfTheFieldAreShownAndDeleted()
+        Ui.OnModal(Sub(f) Db.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5")))
+        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        Open("Name", Sub(m) Ui.Click(m, "DupliRecord"))
+        Assert.Equal("1,5", Ids())
+    End Sub
+
+    <Fact>
+    Public Sub TrueRowsOfAYesNoFieldAreShownAndDeleted()
+        Ui.OnModal(Sub(f) Db.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5")))
+        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        Open("Sent", Sub(m) Ui.Click(m, "TrueRecord"))
+        Assert.Equal("2,4", Ids())
+    End Sub
+
+    <Fact>
+    Public Sub TrueRowsRefuseAFieldThatIsNotYesNo()
+        Ui.Answer(DialogResult.OK)
+        Open("Name", Sub(m) Ui.Click(m, "TrueRecord"))
+        Assert.Equal({"Yes/No型フィールドを選択してください。"}, Ui.Boxes.Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub TheTableIsExportedToCsv()
+        Dim csv = Path.Combine(Path.GetTempPath(), "outdb.csv")
+        File.Delete(csv)
+        Ui.OnModal(Db.Choose(csv))
+        Ui.Answer(DialogResult.OK)
+        Open("", Sub(m) Ui.Click(m, "CsvExport"))
+        Assert.Equal("ID,Name,Sent|1, a ,True|2,b,False", String.Join("|", File.ReadAllLines(csv, Encoding.GetEncoding(932)).Take(3)))
+    End Sub
+
+    <Fact>
+    Public Sub SpacesAreTrimmedFromTheField()
+        Ui.Answer(DialogResult.OK)
+        Open("Name", Sub(m) Ui.Click(m, "DataTrim"))
+        Assert.Equal("a", Db.Query(Target, "SELECT Name FROM Orders WHERE ID = 1"))
+    End Sub
+End Class
+
+' The target files as SQLite sees them (the Access stand-in's storage), and the file dialogs answered as a user does.
+Friend Module Db
+    Private failure As Exception
+
+    ' Mono fires no timer tick while a tick runs, so a box opened inside a queued handler would never be answered: the
+    ' handler leaves its steps to the form's own message loop. A failing step closes the form; Menu rethrows it.
+    Public Sub Later(ByVal f As Form, ByVal steps As Action)
+        f.BeginInvoke(Sub()
+                          Try
+                              steps()
+                          Catch ex As Exception
+                              If failure Is Nothing Then failure = ex
+                              f.Close()
+                          End Try
+                      End Sub)
+    End Sub
+
+    ' Clicks a menu item of the main form as the user does.
+    Public Sub Menu(ByVal main As Form, ByVal item As String)
+        failure = Nothing
+        Try
+            Ui.Run(Sub() Ui.Click(main, item))
+        Finally
+            If failure IsNot Nothing Then Throw failure
+        End Try
+    End Sub
+
+    Public Sub Sql(ByVal file As String, ByVal ParamArray texts As String())
+        Using cn As New SqliteConnection("Data Source=" & file)
+            cn.Open()
+            For Each t In texts
+                Using c As New SqliteCommand(t, cn)
+                    c.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    Public Function Query(ByVal file As String, ByVal text As String) As String
+        Using cn As New SqliteConnection("Data Source=" & file)
+            cn.Open()
+            Using c As New SqliteCommand(text, cn)
+                Return If(c.ExecuteScalar(), "").ToString()
+            End Using
+        End Using
+    End Function
+
+    ' Types the path into Mono's file dialog and presses its Open/Save button.
+    Public Function Choose(ByVal file As String) As Action(Of Form)
+        Return Sub(f)
+                   f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+End Module
