@@ -623,6 +623,8 @@ Friend Class F_Calvibex
             Else
                 .Sorting = SortOrder.Descending
             End If
+            ' ListViewItemComparer takes the direction from ListViewSort, as in FMailDel.
+            ListViewSort = If(.Sorting = SortOrder.Ascending, 1, -1)
 
             If eventArgs.Column = 1 Then
                 ' Columns 8 and 9 have zero width in the designer and are used only as sort keys.
