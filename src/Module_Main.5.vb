@@ -185,15 +185,16 @@ Partial Module Module_Main
                 F_Calvibex.lblState.Text = "メール受信処理中  " & mailCount + 1 & "/" & tmpMsgCount
 
                 ' The file is read as UTF-8 only to find its charset. When the charset is cp932,
-                ' shift_jis or not found, it is read again with the system default encoding, and
-                ' that second text is used from here on.
+                ' shift_jis or not found, it is read again with code page 932, the ANSI code page
+                ' of the Japanese Windows the program was written for, and that second text is
+                ' used from here on.
                 fs = New StreamReader(tmpFileName(mailCount), System.Text.Encoding.UTF8)
                 sAllMailMessage = fs.ReadToEnd()
                 ' ToLower makes the comparison below ignore case, e.g. "Shift_JIS" matches
                 ' "shift_jis".
                 strMailCharset = CheckCharset(sAllMailMessage).ToLower()
                 If strMailCharset = "cp932" Or strMailCharset = "shift_jis" Or strMailCharset = "" Then
-                    fsDefault = New StreamReader(tmpFileName(mailCount), System.Text.Encoding.Default)
+                    fsDefault = New StreamReader(tmpFileName(mailCount), System.Text.Encoding.GetEncoding(932))
                     sAllMailMessage = fsDefault.ReadToEnd()
                     fsDefault.Close()
                 End If

@@ -3,6 +3,8 @@ Imports System.Text
 Imports Mono.Data.Sqlite
 Imports CallaVel
 
+Namespace Receive
+
 ' Shared setup of the receive and mailbox tests: a new user with the main form open, the test
 ' dovecot's mailbox (POP3_DIR, POP3_PORT; user alice / secret) holding the mails a test puts there,
 ' rules inserted into the user's bppRule.nbs, and the target Access file made in the stand-in's
@@ -14,7 +16,7 @@ Friend Module Rx
     Public ReadOnly Target As String = Path.Combine(Work, "target.accdb")
     Public ReadOnly RuleFile As String = Path.Combine(App.UserData, "bppRule.nbs")
     Public ReadOnly LogFile As String = Path.Combine(App.UserData, "bppLog.nbs")
-    Private seq As Integer
+    Private seq As Long
 
     ''' <summary>New user with the main form open, an empty mailbox and work folder, the target file made by ddl.</summary>
     Public Function Setup(ByVal ddl As String) As F_Calvibex
@@ -33,8 +35,8 @@ Friend Module Rx
     ''' <summary>Puts mails (LF line ends become CRLF) into the mailbox in this order, encoded by enc (UTF-8 if Nothing).</summary>
     Public Sub Put(ByVal enc As Encoding, ByVal ParamArray mails As String())
         For Each m In mails
-            seq += 1
-            File.WriteAllBytes(Path.Combine(Box, "new", String.Format("{0:D10}.M{0}.test", seq)), If(enc, Encoding.UTF8).GetBytes(m.Replace(vbLf, vbCrLf)))
+            seq = Math.Max(seq + 1, Date.UtcNow.Ticks)
+            File.WriteAllBytes(Path.Combine(Box, "new", seq & ".test"), If(enc, Encoding.UTF8).GetBytes(m.Replace(vbLf, vbCrLf)))
         Next
     End Sub
 
@@ -238,7 +240,7 @@ Public Class ReceiveTests
         Put(Nothing, Mail("注文3", "Name: 鈴木"))
         Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
         Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
-        Assert.Equal("注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T"))
+        Assert.Equal("注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T ORDER BY Subject"))
         Assert.Equal("2通正常処理。|1通正常処理。|メールボックスに未読メールがありません。", Rows(LogFile, "SELECT Result FROM eventLog WHERE rtnOK>0 OR Result LIKE 'メール%'"))
     End Sub
 
@@ -295,4 +297,118 @@ Public Class ReceiveTests
         Assert.Equal(1, Kept())
         Ui.Run(Sub() Assert.True(main.mnuMailGet.Enabled))
     End Sub
+
+    <Fact>
+    Public Sub CancelStopsTheRunningReceiveAndTheRulesAfterIt()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"), Mail("注文2", "Name: 佐藤"), Mail("注文3", "Name: 鈴木"))
+        Rule("NewMsgOnly", 1)
+        Rule("SettingName", "受信2")
+        Dim cancel As EventHandler = Sub(o, e) If main.lblState.Text.EndsWith("2/3") Then main.BeginInvoke(Sub() Ui.Click(main, "ToolStripButton2"))
+        Ui.Answer(DialogResult.OK)
+        Ui.Run(Sub()
+                   AddHandler main.lblState.TextChanged, cancel
+                   Ui.Click(main, "mnuMailGet")
+                   RemoveHandler main.lblState.TextChanged, cancel
+               End Sub)
+        Assert.Equal("受信処理を中止しました。", Ui.Boxes.Single())
+        Assert.Equal("注文1|注文2", Rows(Target, "SELECT Subject FROM T"))
+        Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+        Assert.Equal("注文1|注文2|注文3|注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T"))
+    End Sub
+
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    <InlineData(2)>
+    Public Sub TheTimerReceivesAndSetsTheNextTimeByMode(ByVal mode As Integer)
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"))
+        Rule()
+        Dim daily = Now.AddDays(-2).AddMinutes(-1)
+        ClassRegistry.setConnectValue(mode, 5, daily.ToString())
+        ClassRegistry.getConnectValue()
+        nextExecTime = Now.AddSeconds(-1)
+        Dim started = Now
+        Ui.Run(Sub() main.GetType().GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, {main.Timer1, EventArgs.Empty}))
+        Assert.Equal("注文1", Rows(Target, "SELECT Subject FROM T"))
+        Ui.Run(Sub()
+                   Assert.Equal(mode <> 0, main.Timer1.Enabled)
+                   main.Timer1.Enabled = False
+               End Sub)
+        If mode = 1 Then Assert.InRange(nextExecTime, started.AddMinutes(5).AddSeconds(-1), Now.AddMinutes(5))
+        If mode = 2 Then Assert.Equal(daily.AddDays(3).ToString(), nextExecTime.ToString())
+        If mode = 2 Then Assert.Equal(nextExecTime.ToString(), Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Pelvolor\CallaVel\Connect").GetValue("Time"))
+    End Sub
+
+    <Fact>
+    Public Sub PeriodReceivesTheMailDatedInTheRangeOfOneRule()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田").Replace("05 Mar", "01 Mar"), Mail("注文2", "Name: 佐藤"), Mail("注文3", "Name: 鈴木").Replace("05 Mar", "10 Mar"))
+        Rule()
+        Rule("SettingName", "受信2", "Validity", 0, "NewMsgOnly", 1)
+        For Each all In {False, False, True}
+            Ui.Answer(DialogResult.OK)
+            Ui.Run(Sub()
+                       Ui.Click(main, "mnuPeriod")
+                       Dim period = CallaVel.My.MyProject.Forms.FPeriod
+                       period.TargetRule.Text = "受信2"
+                       period.DT1.Value = #3/3/2024#
+                       period.DT2.Value = #3/7/2024#
+                       period.AllMsgReceive.Checked = all
+                       Ui.Click(period, "Start_Button")
+                       period.Close()
+                   End Sub)
+        Next
+        Assert.Equal("注文2|注文2", Rows(Target, "SELECT Subject FROM T"))
+    End Sub
+
+    <Fact>
+    Public Sub ClickingAColumnHeaderSortsTheMainList()
+        Dim main = Setup(Orders)
+        Put(Nothing, Mail("b", "Name: 1"), Mail("c", "Name: 2"), Mail("a", "Name: 3"))
+        Rule()
+        Ui.Run(Sub()
+                   Ui.Click(main, "mnuMailGet")
+                   Dim click = GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                   Dim order = Function() String.Join("", main.ReceiveMailList.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(3).Text))
+                   click.Invoke(main.ReceiveMailList, {New ColumnClickEventArgs(3)})
+                   Assert.Equal("cba", order())
+                   click.Invoke(main.ReceiveMailList, {New ColumnClickEventArgs(3)})
+                   Assert.Equal("abc", order())
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AutoStartReceivesOnceWithoutAWindowAndEnds()
+        Setup(Orders)
+        Put(Nothing, Mail("注文1", "Name: 山田"), Mail("注文2", "Name: 佐藤"))
+        Rule()
+        App.Close()
+        Using p = Process.Start(New ProcessStartInfo("mono", "CallaVel.exe --auto") With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+            Assert.True(p.WaitForExit(120000))
+        End Using
+        Assert.Equal("注文1|注文2", Rows(Target, "SELECT Subject FROM T"))
+        Assert.Equal("受信処理を開始しました。|2通正常処理。", Rows(LogFile, "SELECT Result FROM eventLog"))
+    End Sub
+
+    <Fact>
+    Public Sub EmlFilesOfTheFolderAreReadOnceAndDeletedWhenStored()
+        Dim main = Setup(Orders)
+        Dim dir = Path.Combine(Work, "eml")
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "1.eml"), Mail("注文1", "Name: 山田").Replace(vbLf, vbCrLf))
+        File.WriteAllBytes(Path.Combine(dir, "2.eml"), Encoding.GetEncoding(932).GetBytes(Mail("注文2", "Name: 佐藤", "Content-Type: text/plain; charset=shift_jis").Replace(vbLf, vbCrLf)))
+        Dim id = Rule("ReceiveMethod", 1, "ConvertFolder", dir, "NewMsgOnly", 1)
+        Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+        Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+        Assert.Equal("注文1,山田|注文2,佐藤", Rows(Target, "SELECT Subject, Name FROM T ORDER BY Subject"))
+        File.WriteAllText(Path.Combine(dir, "3.eml"), Mail("注文3", "Name: 鈴木").Replace(vbLf, vbCrLf))
+        Rows(RuleFile, "UPDATE ConnectRule SET MailDelete=1 WHERE ID=?", id)
+        Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+        Assert.Equal("注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T ORDER BY Subject"))
+        Assert.Equal({"1.eml", "2.eml"}, Directory.GetFiles(dir).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+    End Sub
 End Class
+
+End Namespace
