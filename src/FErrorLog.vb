@@ -109,6 +109,15 @@ Friend Class FErrorLog
         e.Cancel = Not DataGridView1SelectedDelete()
     End Sub
 
+    ' Mono's grid removes the rows selected by their header on Delete without raising UserDeletingRow,
+    ' so the key is taken here and goes the menu's way: the prompt, the DELETE, then the grid row.
+    Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
+        If e.KeyCode <> Keys.Delete OrElse DataGridView1.SelectedRows.Count = 0 Then Exit Sub
+        e.Handled = True
+        DataGridView1.AllowUserToDeleteRows = False
+        mnuDelete_Click(sender, e)
+    End Sub
+
     ''' <summary>
     ''' The database row is deleted first, and the grid row is removed only after that succeeds.
     ''' </summary>
@@ -122,7 +131,9 @@ Friend Class FErrorLog
         Dim rowindex As Integer = Me.DataGridView1.CurrentRow.Index
 
         '選択中の行をグリッドから削除する
-        Me.DataGridView1.Rows.RemoveAt(rowindex)
+        ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
+        ' the binding manager removes the table row on both.
+        BindingContext(DataGridView1.DataSource).RemoveAt(rowindex)
     End Sub
 
     ''' <summary>

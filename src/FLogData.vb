@@ -127,6 +127,15 @@ Friend Class FLogData
 		e.Cancel = Not DataGridView1SelectedDelete()
 	End Sub
 	
+	' Mono's grid removes the rows selected by their header on Delete without raising UserDeletingRow,
+	' so the key is taken here and goes the menu's way: the prompt, the DELETE, then the grid row.
+	Private Sub DataGridView1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles DataGridView1.KeyDown
+		If e.KeyCode <> Keys.Delete OrElse DataGridView1.SelectedRows.Count = 0 Then Exit Sub
+		e.Handled = True
+		DataGridView1.AllowUserToDeleteRows = False
+		mnuDelete_Click(sender, e)
+	End Sub
+	
 	Private Function DataGridView1SelectedDelete() As Boolean
 		If System.Windows.Forms.MessageBox.Show("選択した行を削除してよろしいですか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Cancel Then
 			Return False
@@ -159,7 +168,9 @@ Friend Class FLogData
 		If Not DataGridView1SelectedDelete() Then Exit Sub
 		Dim selectedRow As Integer
 		selectedRow = DataGridView1.CurrentRow.Index
-		DataGridView1.Rows.RemoveAt(selectedRow)
+		' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
+		' the binding manager removes the table row on both.
+		BindingContext(DataGridView1.DataSource).RemoveAt(selectedRow)
 		
 	End Sub
 	

@@ -73,11 +73,22 @@ Public Class FReceiveLog
         e.Cancel = Not SelectedDelete(e.Row)
     End Sub
 
+    ' Mono's grid removes the rows selected by their header on Delete without raising UserDeletingRow,
+    ' so the key is taken here and goes the menu's way: the prompt, the DELETE, then the grid row.
+    Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
+        If e.KeyCode <> Keys.Delete OrElse DataGridView1.SelectedRows.Count = 0 Then Exit Sub
+        e.Handled = True
+        DataGridView1.AllowUserToDeleteRows = False
+        mnuDelete_Click(sender, e)
+    End Sub
+
     Public Sub mnuDelete_Click(sender As Object, e As EventArgs) Handles mnuDelete.Click
         If DataGridView1.CurrentRow Is Nothing OrElse Not SelectedDelete(DataGridView1.CurrentRow) Then
             Exit Sub
         End If
-        DataGridView1.Rows.RemoveAt(DataGridView1.CurrentRow.Index)
+        ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
+        ' the binding manager removes the table row on both.
+        BindingContext(DataGridView1.DataSource).RemoveAt(DataGridView1.CurrentRow.Index)
     End Sub
 
     ''' <summary>

@@ -1,0 +1,119 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text
+Imports Mono.Data.Sqlite
+
+' Issue 6, jobs 1-3 and 5: the three log windows opened from the main form's ファイル menu, and the purge
+' at every start. Logs are written by the program's own log writers; the purge's dates are then set in
+' the stand-in's storage (SQLite, dates as 'yyyy/MM/dd HH:mm:ss' text).
+Public Class LogsTests
+    ''' <summary>Runs SQL on the log file the program uses; returns the rows as "a,b|c,d".</summary>
+    Friend Shared Function Sql(ByVal text As String) As String
+        Using cn As New SqliteConnection("Data Source=" & logFileName.Replace("\", "/")), cmd = cn.CreateCommand()
+            cn.Open()
+            cmd.CommandText = text
+            Dim found As New List(Of String)
+            Using r = cmd.ExecuteReader()
+                While r.Read()
+                    found.Add(String.Join(",", Enumerable.Range(0, r.FieldCount).Select(Function(i) Convert.ToString(r.GetValue(i)))))
+                End While
+            End Using
+            Return String.Join("|", found)
+        End Using
+    End Function
+
+    ''' <summary>Writes one row of each log through the program's writers; `key` goes into the account, subject and MailNo.</summary>
+    Friend Shared Sub Seed(ByVal key As Integer, Optional ByVal headerDate As String = "2024/03/05 10:00:00")
+        ReDim rtnInfo(1)
+        rtnInfo(1).Account = "user" & key
+        rtnInfo(1).subject = "件名" & key
+        rtnInfo(1).Result = "1件受信しました。"
+        Assert.Equal(0, addEventLogStart(1))
+        strHeaderSubject = "件名" & key : strHeaderFrom = "taro@example.com" : strHeaderTo = "orders@example.com"
+        tmpHeader = "Subject: 件名" & key & vbCrLf & "Date: Tue, 05 Mar 2024 10:00:00 +0900"
+        TmpMessage = tmpHeader & vbCrLf & vbCrLf & "本文" & key
+        Assert.Equal(0, addMailLog(CShort(-104 - key)))
+        lngMailNo = key : strErrorCode = "" : strHeaderDate = headerDate : strHeaderType = "text/plain" : strHeaderMessageID = "<" & key & "@example.com>"
+        Assert.Equal(0, addReceiveMailLog(100 * key))
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the main form's menu item and runs `body` on the form it opens (modal or not), then closes
+    ''' that form; the modal boxes that follow are answered in order.
+    ''' </summary>
+    Friend Shared Sub Open(ByVal main As CallaVel.F_Calvibex, ByVal menu As String, ByVal modal As Boolean, ByVal body As Action(Of Form), ByVal ParamArray boxes As Action(Of Form)())
+        Dim failure As Exception = Nothing
+        Dim script = Sub(f As Form)
+                         Try
+                             body(f)
+                         Catch ex As Exception
+                             failure = ex
+                         End Try
+                         f.Close()
+                     End Sub
+        If modal Then Ui.OnModal(Sub(f) f.BeginInvoke(Sub() script(f)))
+        For Each b In boxes
+            Ui.OnModal(b)
+        Next
+        Try
+            Ui.Run(Sub()
+                       Ui.Click(main, menu)
+                       If Not modal Then script(Application.OpenForms.Cast(Of Form)().Last())
+                   End Sub)
+        Finally
+            If failure IsNot Nothing Then Throw New Exception("in the form opened by " & menu & "; boxes: " & String.Join(" | ", Ui.Boxes), failure)
+        End Try
+    End Sub
+
+    ''' <summary>Answers Mono's save dialog with the file name typed in and its save button.</summary>
+    Friend Shared Function SaveAs(ByVal file As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim dialog = f.Controls.Cast(Of Control)().OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
+                   dialog.Text = file
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    <Theory>
+    <InlineData("mnuEventLog", "eventLog", "Account", True, True)>
+    <InlineData("mnuErrLog", "errorLog", "subject", True, True)>
+    <InlineData("mnuReceiveLog", "receiveLog", "HeaderSubject", False, False)>
+    Public Sub ALogIsShownDeletedByMenuAndRowHeaderExportedAndEmptied(ByVal menu As String, ByVal table As String, ByVal key As String, ByVal modal As Boolean, ByVal warns As Boolean)
+        App.NewUser()
+        Dim main = App.Start()
+        For i = 1 To 3
+            Seed(i)
+        Next
+        Dim csv = Path.Combine(strAppDataPath.Replace("\", "/"), table & ".csv")
+        Dim shown As New List(Of String), states As New List(Of String), exported As String = Nothing
+        Dim ok As Action(Of Form) = Sub(b) b.DialogResult = DialogResult.OK
+        Dim boxes As New List(Of Action(Of Form)) From {Sub(b) b.DialogResult = DialogResult.Cancel, ok, ok}
+        If warns Then boxes.Add(ok)
+        boxes.AddRange({SaveAs(csv), ok, ok, ok})
+        Open(main, menu, modal, Sub(f)
+                             Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                             Dim listed = Function() grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(key).Value))
+                             Dim state = Sub() states.Add(String.Join("|", listed().OrderBy(Function(x) x)) & " = " & Sql("SELECT " & key & " FROM " & table & " ORDER BY 1"))
+                             shown.AddRange(listed())
+                             ' The first row: kept on Cancel, deleted on OK; then the next one by its row header and the Delete key.
+                             grid.CurrentCell = grid.Rows(0).Cells(key)
+                             Ui.Click(f, "mnuDelete")
+                             state()
+                             Ui.Click(f, "mnuDelete")
+                             state()
+                             grid.CurrentCell = grid.Rows(0).Cells(key)
+                             grid.Rows(0).Selected = True
+                             grid.GetType().GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Delete)})
+                             state()
+                             Ui.Click(f, "mnuCsvExport")
+                             exported = File.ReadAllText(csv, Encoding.GetEncoding("shift-jis"))
+                             Ui.Click(f, "mnuAllDel")
+                         End Sub, boxes.ToArray())
+        If table = "eventLog" Then Assert.Equal({"user3", "user2", "user1"}, shown)
+        Assert.Equal(Enumerable.Range(0, 3).Select(Function(i) String.Join("|", shown.Skip(i).OrderBy(Function(x) x))).Select(Function(x) x & " = " & x), states)
+        Assert.Contains(key, exported.Split(ControlChars.Cr)(0))
+        Assert.Contains(shown(2), exported)
+        Assert.DoesNotContain(shown(1), exported)
+        Assert.Equal("", Sql("SELECT * FROM " & table))
+    End Sub
+End Class
