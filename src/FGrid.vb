@@ -35,15 +35,16 @@ Friend Class FGrid
 				For cnt = 0 To DataGridView1.Rows.Count - 1
 					If Not DataGridView1.Rows(cnt).Cells(0).Value = Nothing Then
 						' Each pair is written as two quoted fields and CRLF, the format
-						' setDataGrid reads back. Rows with an empty item name are left out. Code
-						' page 932 is Shift-JIS, the encoding used when the file is created.
+						' setDataGrid reads back. Rows with an empty item name are left out.
 						buff.Append("""" & DataGridView1.Rows(cnt).Cells(0).Value.ToString & """" & "," & """" & DataGridView1.Rows(cnt).Cells(1).Value.ToString & """" & vbCrLf)
 					End If
 				Next
-				Dim dfil As String = strExFileName
-				Dim sw As New System.IO.StreamWriter(dfil, False, System.Text.Encoding.GetEncoding(932))
-				sw.Write(buff.ToString)
-				sw.Dispose()
+				' Written with the file functions that read it back (setDataGrid, getExcelFieldName),
+				' so both use one encoding: the system's on Windows, UTF-8 under Mono.
+				Dim intFileNo As Integer = FreeFile()
+				FileOpen(intFileNo, strExFileName, OpenMode.Output)
+				Print(intFileNo, buff.ToString)
+				FileClose(intFileNo)
 				MessageBox.Show("定義ファイルを保存しました。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
 			Catch ex As Exception
 				MessageBox.Show("定義ファイルを保存できませんでした。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
@@ -208,10 +209,10 @@ Friend Class FGrid
 					End If
 				Next
 				' The file is written before "saved" is shown, as OK does.
-				Dim dfil As String = strExFileName
-				Dim sw As New System.IO.StreamWriter(dfil, False, System.Text.Encoding.GetEncoding(932))
-				sw.Write(buff.ToString)
-				sw.Dispose()
+				Dim intFileNo As Integer = FreeFile()
+				FileOpen(intFileNo, strExFileName, OpenMode.Output)
+				Print(intFileNo, buff.ToString)
+				FileClose(intFileNo)
 				MessageBox.Show("定義ファイルを保存しました。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
 			Catch ex As Exception
 				MessageBox.Show("定義ファイルを保存できませんでした。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
