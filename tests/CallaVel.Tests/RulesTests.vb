@@ -79,13 +79,13 @@ Public Class RulesTests
         End Try
     End Sub
 
-    ''' <summary>Opens 設定 > 受信メール設定, before the boxes queued already, runs the handler on the list and closes it.</summary>
-    Private Shared Sub InList(ByVal main As Form, ByVal handler As Action(Of Form))
+    ''' <summary>Opens 設定 > 受信メール設定 (or its toolbar button), before the boxes queued already, runs the handler on the list and closes it.</summary>
+    Private Shared Sub InList(ByVal main As Form, ByVal handler As Action(Of Form), Optional ByVal opener As String = "mnuServer")
         Later(Sub(cl)
                     handler(cl)
                     Ui.Click(cl, "CloseButton")
                 End Sub, True)
-        Go(Sub() Ui.Click(main, "mnuServer"))
+        Go(Sub() Ui.Click(main, opener))
     End Sub
 
     ''' <summary>Selects the list rows with these setting names.</summary>
@@ -146,15 +146,19 @@ Public Class RulesTests
         Drop(f, "MarkList", ": (半角ｺﾛﾝ)")
     End Sub
 
-    ''' <summary>Adds a rule through 新規設定: TypeRule, then what more is given, then OK.</summary>
-    Private Shared Sub AddRule(ByVal main As Form, ByVal name As String, Optional ByVal more As Action(Of Form) = Nothing)
+    ''' <summary>Adds a rule through 新規設定: TypeRule, then what more is given (answering its file dialogs with picks), then OK.</summary>
+    Private Shared Sub AddRule(ByVal main As Form, ByVal name As String, Optional ByVal more As Action(Of Form) = Nothing, Optional ByVal picks As String() = Nothing)
         Later(Sub(f)
                     TypeRule(f, name)
                     If more IsNot Nothing Then more(f)
                     Ui.Click(f, "Ok_Button")
                 End Sub)
+        For Each p In If(picks, {})
+            Pick(p)
+        Next
         InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
     End Sub
+
     ''' <summary>
     ''' Disposes the rule forms on the UI thread: Mono finalizes an undisposed form that has an owner when the
     ''' tests end, and its layout then fails on the finalizer thread.
@@ -232,8 +236,11 @@ Public Class RulesTests
     <Fact>
     Public Sub ARuleAddedInTheEditorReceivesAnEmlMailIntoTheAccessTarget()
         Dim main = Setup()
-        AddRule(main, "受注")
-        File.WriteAllText(Path.Combine(Eml, "1.eml"), "From: a@example.com" & vbCrLf & "Subject: Order" & vbCrLf & "Message-ID: <1@example.com>" & vbCrLf & "Content-Type: text/plain; charset=utf-8" & vbCrLf & vbCrLf & "Name: 山田" & vbCrLf & "Qty: 3" & vbCrLf)
+        Dim folder = Path.Combine(Dir, "受信")
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "1.eml"), "From: a@example.com" & vbCrLf & "Subject: Order" & vbCrLf & "Message-ID: <1@example.com>" & vbCrLf & "Content-Type: text/plain; charset=utf-8" & vbCrLf & vbCrLf & "Name: 山田" & vbCrLf & "Qty: 3" & vbCrLf)
+        AddRule(main, "受注", Sub(f) Tap(f, "Refer_Button"), {folder})
+        Assert.Equal(folder, Saved().Single()("ConvertFolder"))
         Go(Sub() Ui.Click(main, "mnuMailGet"))
         Dim o = Sql(Target, "SELECT * FROM Orders").Single()
         Assert.Equal("山田", o("Name"))
@@ -302,7 +309,7 @@ Public Class RulesTests
                          Choose(cl, "A", "C")
                          Ui.Click(cl, "DeleteRuleButton")
                          listed = Shown(cl)
-                     End Sub)
+                     End Sub, "ToolStripButton3")
         Assert.Equal("選択した受信メール設定を削除しますか?", Ui.Boxes(1))
         Assert.Equal({"B/emlファイル/有効"}, listed)
         Assert.Equal({"B"}, Saved().Select(Function(r) r("SettingName")))
@@ -430,11 +437,12 @@ Public Class RulesTests
         Later(Sub(f)
                   TypeRule(f, "受注")
                   Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
-                  Ui.Ctl(Of RichTextBox)(f, "ExcelFileName").Text = def
+                  Tap(f, "OpenFileDialog_CsvOpenButtonButton")
                   Tap(f, "subCsvEdit")
                   Tap(f, "subCsvEdit")
                   Ui.Click(f, "Ok_Button")
               End Sub)
+        Pick(def)
         Later(Sub(g)
                   columns = Ui.Ctl(Of ListView)(g, "ListView1").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
                   Ui.Click(g, "Read_Button")
@@ -453,7 +461,7 @@ Public Class RulesTests
         InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
         Assert.Equal({"ID", "Name", "Qty", "Comment"}, columns)
         Assert.StartsWith("氏名：山田", shown)
-        Assert.Equal({"定義ファイルを保存しました。", "定義ファイルを保存しました。"}, {Ui.Boxes(4), Ui.Boxes(6)})
+        Assert.Equal({"定義ファイルを保存しました。", "定義ファイルを保存しました。"}, {Ui.Boxes(5), Ui.Boxes(7)})
         Assert.Equal(def, Saved().Single()("ExcelFileName"))
         Assert.Equal(0, getExcelFieldName(def))
         Assert.Equal(2, ExcelFieldNum)
