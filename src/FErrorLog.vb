@@ -10,6 +10,12 @@ Friend Class FErrorLog
     ''' </summary>
     Dim dtSetLog As New DataSet("ErrorLog")
 
+    ' Disposed, so that the menu opens a new window each time: under Mono the grid of a window opened
+    ' again shows none of the rows its Load reads.
+    Private Sub FErrorLog_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.Dispose()
+    End Sub
+
     Private Sub FErrorLog_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         Dim cn As OleDbConnection = New OleDbConnection

@@ -8,8 +8,10 @@ Imports System.Data.OleDb
 Friend Class FLogData
 	Inherits System.Windows.Forms.Form
 	
+	' Disposed, so that the menu opens a new window each time: under Mono the grid of a window opened
+	' again shows none of the rows its Load reads.
 	Private Sub FLogData_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-		Me.Close()
+		Me.Dispose()
 	End Sub	
 	
 	Private dtSetLog As DataSet = New DataSet("EventLog")

@@ -85,35 +85,83 @@ Public Class LogsTests
             Seed(i)
         Next
         Dim csv = Path.Combine(strAppDataPath.Replace("\", "/"), table & ".csv")
-        Dim shown As New List(Of String), states As New List(Of String), exported As String = Nothing
+        Dim shown As List(Of String) = Nothing, states As New List(Of String), exported As String = Nothing
         Dim ok As Action(Of Form) = Sub(b) b.DialogResult = DialogResult.OK
         Dim boxes As New List(Of Action(Of Form)) From {Sub(b) b.DialogResult = DialogResult.Cancel, ok, ok}
         If warns Then boxes.Add(ok)
         boxes.AddRange({SaveAs(csv), ok, ok, ok})
+        Dim grid As DataGridView = Nothing
+        Dim listed = Function() grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(key).Value)).ToList()
+        Dim state = Sub() states.Add(String.Join("|", listed().OrderBy(Function(x) x)) & " = " & Sql("SELECT " & key & " FROM " & table & " ORDER BY 1"))
+        ' Opened twice: a window opened again shows the rows too.
         Open(main, menu, modal, Sub(f)
-                             Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
-                             Dim listed = Function() grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(key).Value))
-                             Dim state = Sub() states.Add(String.Join("|", listed().OrderBy(Function(x) x)) & " = " & Sql("SELECT " & key & " FROM " & table & " ORDER BY 1"))
-                             shown.AddRange(listed())
-                             ' The first row: kept on Cancel, deleted on OK; then the next one by its row header and the Delete key.
-                             grid.CurrentCell = grid.Rows(0).Cells(key)
-                             Ui.Click(f, "mnuDelete")
-                             state()
-                             Ui.Click(f, "mnuDelete")
-                             state()
-                             grid.CurrentCell = grid.Rows(0).Cells(key)
-                             grid.Rows(0).Selected = True
-                             grid.GetType().GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Delete)})
-                             state()
-                             Ui.Click(f, "mnuCsvExport")
-                             exported = File.ReadAllText(csv, Encoding.GetEncoding("shift-jis"))
-                             Ui.Click(f, "mnuAllDel")
-                         End Sub, boxes.ToArray())
+                                    grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                                    shown = listed()
+                                End Sub)
+        Open(main, menu, modal, Sub(f)
+                                    grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                                    Assert.Equal(shown, listed())
+                                    ' The first row: kept on Cancel, deleted on OK; then the next one by its row header and the Delete key.
+                                    grid.CurrentCell = grid.Rows(0).Cells(key)
+                                    Ui.Click(f, "mnuDelete")
+                                    state()
+                                    Ui.Click(f, "mnuDelete")
+                                    state()
+                                    grid.CurrentCell = grid.Rows(0).Cells(key)
+                                    grid.Rows(0).Selected = True
+                                    grid.GetType().GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Delete)})
+                                    state()
+                                    Ui.Click(f, "mnuCsvExport")
+                                    exported = File.ReadAllText(csv, Encoding.GetEncoding("shift-jis"))
+                                    Ui.Click(f, "mnuAllDel")
+                                End Sub, boxes.ToArray())
         If table = "eventLog" Then Assert.Equal({"user3", "user2", "user1"}, shown)
         Assert.Equal(Enumerable.Range(0, 3).Select(Function(i) String.Join("|", shown.Skip(i).OrderBy(Function(x) x))).Select(Function(x) x & " = " & x), states)
         Assert.Contains(key, exported.Split(ControlChars.Cr)(0))
         Assert.Contains(shown(2), exported)
         Assert.DoesNotContain(shown(1), exported)
         Assert.Equal("", Sql("SELECT * FROM " & table))
+    End Sub
+
+    <Fact>
+    Public Sub AnErrorRowShowsItsHeaderBodyAndGuideAndHelpIsOffered()
+        App.NewUser()
+        Dim main = App.Start()
+        Seed(2)
+        Dim texts As String = Nothing
+        Open(main, "mnuErrLog", True, Sub(f)
+                                          Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                                          grid.CurrentCell = grid.Rows(0).Cells("subject")
+                                          grid.GetType().GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(3, 0)})
+                                          texts = Ui.Ctl(Of RichTextBox)(f, "MailHeader").Text & "|" & Ui.Ctl(Of RichTextBox)(f, "MailBody").Text & "|" & Ui.Ctl(Of TextBox)(f, "ErrorGuide").Text
+                                          Ui.Click(f, "mnuHelp")
+                                      End Sub, Sub(b) b.DialogResult = DialogResult.OK)
+        Assert.Equal("Subject: 件名2" & vbLf & "Date: Tue, 05 Mar 2024 10:00:00 +0900|本文2|受信メールの項目名がデータベースのサブテーブル(1)のフィールド名と一つも一致していません。サブテーブル(1)の設定に誤りがないかも確認してください。", texts.Replace(vbCr, ""))
+        ' No help file ships beside the program.
+        Assert.Equal("ヘルプファイルが見つからないため開くことができません。", Ui.Boxes.Last())
+    End Sub
+
+    ' Retention of 5 days for the event log, 10 for the receive log, 20 for the error log: at the next start
+    ' the row dated at each limit goes into the dated CSV of the shared folder and out of its table, the
+    ' row a second later stays.
+    <Fact>
+    Public Sub TheStartPurgesRowsAtTheLimitIntoDatedCsvFilesAndKeepsTheRest()
+        App.NewUser()
+        App.Start()
+        ClassRegistry.setLogSave(5, 10, 20)
+        Dim limit = Function(days As Integer, later As Integer) Date.Today.AddDays(-days).AddSeconds(later)
+        Seed(1, CStr(limit(10, 0)))
+        Seed(2, CStr(limit(10, 1)))
+        Dim stamp = Function(days As Integer, later As Integer) limit(days, later).ToString("yyyy/MM/dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+        Sql("UPDATE eventLog SET Date = CASE Account WHEN 'user1' THEN '" & stamp(5, 0) & "' ELSE '" & stamp(5, 1) & "' END")
+        Sql("UPDATE errorLog SET Date = CASE subject WHEN '件名1' THEN '" & stamp(20, 0) & "' ELSE '" & stamp(20, 1) & "' END")
+        App.Close()
+        App.Start()
+        For Each t In {"eventLog,Account,user", "receiveLog,HeaderSubject,件名", "errorLog,subject,件名"}.Select(Function(x) x.Split(","c))
+            Assert.Equal(t(2) & "2", Sql("SELECT " & t(1) & " FROM " & t(0)))
+            Dim csv = File.ReadAllText(Path.Combine(strCommonAppDataPath.Replace("\", "/"), t(0) & Date.Today.ToString("yyyyMMdd") & ".csv"), Encoding.GetEncoding("shift-jis"))
+            Assert.Contains(t(2) & "1", csv)
+            Assert.DoesNotContain(t(2) & "2", csv)
+        Next
     End Sub
 End Class
