@@ -109,7 +109,7 @@ Partial Class FRegist
                 DatabaseType.Text = ""
             Else
                 ' Codes map as follows: 0/1 Access, 10/11 Excel, 20/21 SQL Server, 30 Oracle, 40
-                ' MySQL. Any other code leaves DatabaseType unchanged, and non-numeric text gives
+                ' MySQL, 50 PostgreSQL. Any other code leaves DatabaseType unchanged, and non-numeric text gives
                 ' 0. These strings must stay identical to the items added in FRegist_Load.
                 iFType = Val(dbFileType.Text)
                 If iFType = 0 Then
@@ -128,6 +128,8 @@ Partial Class FRegist
                     DatabaseType.Text = "Oracle"
                 ElseIf iFType = 40 Then
                     DatabaseType.Text = "MySQL(ODBCデータソース)"
+                ElseIf iFType = 50 Then
+                    DatabaseType.Text = "PostgreSQL(ODBCデータソース)"
                 End If
             End If
 
@@ -592,6 +594,7 @@ Partial Class FRegist
             DatabaseType.Items.Add("Oracle")
             'Oracle Mysqlを追加
             DatabaseType.Items.Add("MySQL(ODBCデータソース)")
+            DatabaseType.Items.Add("PostgreSQL(ODBCデータソース)")
         Else
             DatabaseType.Items.Clear()
             DatabaseType.Items.Add("Access2007-2016(*.accd*)")
@@ -603,6 +606,7 @@ Partial Class FRegist
             DatabaseType.Items.Add("Oracle")
             'Oracle Mysqlを追加
             DatabaseType.Items.Add("MySQL(ODBCデータソース)")
+            DatabaseType.Items.Add("PostgreSQL(ODBCデータソース)")
         End If
 
         Charset.Items.Clear()

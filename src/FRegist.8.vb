@@ -32,6 +32,7 @@ Partial Friend Class FRegist
                 .Items.Add("SQL Server(SQL Server認証)")
                 .Items.Add("Oracle")
                 .Items.Add("MySQL(ODBCデータソース)")
+                .Items.Add("PostgreSQL(ODBCデータソース)")
                 .Text = Dammy_Renamed
             End With
             'コンボボックスの設定
@@ -115,6 +116,7 @@ Partial Friend Class FRegist
                 .Items.Add("SQL Server(SQL Server認証)")
                 .Items.Add("Oracle")
                 .Items.Add("MySQL(ODBCデータソース)")
+                .Items.Add("PostgreSQL(ODBCデータソース)")
                 .Text = Dammy_Renamed
             End With
             'コンボボックスの設定
@@ -239,6 +241,7 @@ Partial Friend Class FRegist
                     .Items.Add("SQL Server(SQL Server認証)")
                     .Items.Add("Oracle")
                     .Items.Add("MySQL(ODBCデータソース)")
+                    .Items.Add("PostgreSQL(ODBCデータソース)")
                     .Text = Dammy_Renamed
                 End With
             Else
@@ -253,6 +256,7 @@ Partial Friend Class FRegist
                         .Items.Add("SQL Server(SQL Server認証)")
                         .Items.Add("Oracle")
                         .Items.Add("MySQL(ODBCデータソース)")
+                        .Items.Add("PostgreSQL(ODBCデータソース)")
                     End With
                     ' Excel entries are absent from the mode 3 list, so an Excel choice is not
                     ' restored here. The selection handler is called directly for the rebuilt
@@ -268,6 +272,7 @@ Partial Friend Class FRegist
                         .Items.Add("SQL Server(SQL Server認証)")
                         .Items.Add("Oracle")
                         .Items.Add("MySQL(ODBCデータソース)")
+                        .Items.Add("PostgreSQL(ODBCデータソース)")
                         .Text = Dammy_Renamed
                     End With
                 End If
@@ -350,6 +355,7 @@ Partial Friend Class FRegist
                 .Items.Add("SQL Server(SQL Server認証)")
                 .Items.Add("Oracle")
                 .Items.Add("MySQL(ODBCデータソース)")
+                .Items.Add("PostgreSQL(ODBCデータソース)")
                 .Text = Dammy_Renamed
             End With
             'コンボボックスの設定
