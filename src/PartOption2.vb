@@ -229,6 +229,7 @@ Public Class PartOption2
 
         ' The header is everything before the first blank line.
         tmpHeader = Message.Substring(0, w)
+        tmpHeaderLow = tmpHeader.ToLower ' the header getters read the lowered copy, as the receive sets it
         'ヘッダー部分を抜き出す
         strHeaderFrom = getHeaderFrom()
         strHeaderTo = getHeaderTo()

@@ -24,7 +24,7 @@ Namespace Global.ADOX
 
         ' Makes a new, empty database at the Data Source of the string; an existing file is refused.
         Public Sub Create(ByVal ConnectString As String)
-            Dim path As String = New OleDbConnectionStringBuilder(ConnectString).DataSource
+            Dim path As String = CStr(New Common.DbConnectionStringBuilder With {.ConnectionString = ConnectString}("Data Source"))
             If IO.File.Exists(path) Then Throw New IO.IOException("データベースは既に存在します。" & path)
             IO.File.WriteAllBytes(path, New Byte() {})
             let_ActiveConnection(ConnectString)
