@@ -4,17 +4,20 @@ Friend Class F_Calvibex
 #Region "Windows API関連の宣言"
     Private Declare Function FindExecutableA Lib "shell32" (ByVal lpFile As String, ByVal lpDir As String, ByVal lpResult As String) As Integer
 #End Region
-    Private objMutex As System.Threading.Mutex
+    Private objMutex As System.IO.FileStream
     Private bConnect As Boolean 'サーバとの接続フラグ
     Private Sub Form_Initialize_Renamed()
-        ' The named mutex is held for the life of the form and released in FormClosed. WaitOne(0)
-        ' returns at once, and False means another instance owns the name.
-        objMutex = New System.Threading.Mutex(False, "CallaVel")
-        If objMutex.WaitOne(0, False) = False Then
+        ' A lock on a file in the user's profile is held for the life of the form and released in
+        ' FormClosed (Mono's named mutexes are not seen by other processes). Lock fails at once
+        ' while another instance holds it.
+        objMutex = New System.IO.FileStream(System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".CallaVel.lock"), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite)
+        Try
+            objMutex.Lock(0, 1)
+        Catch ex As System.IO.IOException
             ' End stops the process immediately, before the form is shown.
             MessageBox.Show("PeltaVoは既に起動しているので二重に起動することはできません。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End
-        End If
+        End Try
 
         ' レジストリ用情報取得
         If ClassRegistry.getLicensingValue() <> 1 Then
