@@ -346,8 +346,9 @@ Module ClassRegistry
 
     End Function
     ''' <summary>
-    ''' Writes yesterday's date, in the same two encodings, under two other keys. Each one is in its
-    ''' own Try, so a failure on the first does not skip the second.
+    ''' Writes yesterday's date, in the same two encodings, where getTrialLimitValue reads it (342A
+    ''' and the program key) and again under BPP8. Each one is in its own Try, so a failure on the
+    ''' first does not skip the second.
     ''' </summary>
     Public Sub setTrialLimitYesterday()
         Dim rkeyCommon As String = conRegKeyCommon
@@ -355,10 +356,10 @@ Module ClassRegistry
         Dim dtn As Date = Date.Now
         dt = dtn.AddDays(-1)
         Try
-            Dim rkey As String = "SOFTWARE\Pelvolor\BPP9"
+            Dim rkey As String = conRegKey
             Dim regCommonKey As RegistryKey = Registry.CurrentUser.CreateSubKey(rkeyCommon)
             Dim strTL As String = Convert.ToString(Integer.Parse(dt.ToString("yyyyMMdd")), 16)
-            regCommonKey.SetValue("3377", strTL)
+            regCommonKey.SetValue("342A", strTL)
             regCommonKey.Close()
             Dim regKey As RegistryKey = Registry.CurrentUser.CreateSubKey(rkey)
             regKey.SetValue("100", Convert.ToString(Integer.Parse(dt.ToString("yyyy")), 2))
