@@ -22,12 +22,11 @@ Public Class LogsTests
         End Using
     End Function
 
-    ''' <summary>Writes one row of each log through the program's writers; `key` goes into the account, subject and MailNo.</summary>
+    ''' <summary>Writes one row of each log through the program's writers; `key` marks the account, the subjects and MailNo.</summary>
     Friend Shared Sub Seed(ByVal key As Integer, Optional ByVal headerDate As String = "2024/03/05 10:00:00")
         ReDim rtnInfo(1)
         rtnInfo(1).Account = "user" & key
         rtnInfo(1).subject = "件名" & key
-        rtnInfo(1).Result = "1件受信しました。"
         Assert.Equal(0, addEventLogStart(1))
         strHeaderSubject = "件名" & key : strHeaderFrom = "taro@example.com" : strHeaderTo = "orders@example.com"
         tmpHeader = "Subject: 件名" & key & vbCrLf & "Date: Tue, 05 Mar 2024 10:00:00 +0900"
@@ -68,8 +67,8 @@ Public Class LogsTests
     ''' <summary>Answers Mono's save dialog with the file name typed in and its save button.</summary>
     Friend Shared Function SaveAs(ByVal file As String) As Action(Of Form)
         Return Sub(f)
-                   Dim dialog = f.Controls.Cast(Of Control)().OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
-                   dialog.Text = file
+                   Dim name = f.Controls.Cast(Of Control)().OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
+                   name.Text = file
                    CType(f.AcceptButton, Button).PerformClick()
                End Sub
     End Function
