@@ -260,9 +260,10 @@ Partial Module Module_Main
                 receiveCharset = CheckCharset(buffresult).ToLower
 
                 ' Without a charset, or with a Shift_JIS one, the same raw bytes are decoded again
-                ' with the system ANSI code page instead of UTF-8.
+                ' with code page 932, the ANSI code page of the Japanese Windows the program was
+                ' written for, instead of UTF-8.
                 If receiveCharset = "cp932" Or receiveCharset = "shift_jis" Or receiveCharset = "" Then
-                    buffresult = System.Text.Encoding.Default.GetString(buffBack)
+                    buffresult = System.Text.Encoding.GetEncoding(932).GetString(buffBack)
                 End If
 
                 tmpHeader = Replace(buffresult, vbCrLf + "." + vbCrLf, vbCrLf)

@@ -451,10 +451,11 @@ Partial Module Module_Main
             Dim tmpcharSet As String = CheckCharset(Tmp_Data)
             tmpcharSet = tmpcharSet.ToLower
 
-            ' For these charsets, or when none is found, the raw bytes are re-decoded with
-            ' Encoding.Default, the system ANSI code page, instead of UTF-8.
+            ' For these charsets, or when none is found, the raw bytes are re-decoded with code
+            ' page 932, the ANSI code page of the Japanese Windows the program was written for,
+            ' instead of UTF-8.
             If tmpcharSet = "cp932" Or tmpcharSet = "shift_jis" Or tmpcharSet = "" Then
-                Tmp_Data = Text.Encoding.Default.GetString(retByte)
+                Tmp_Data = Text.Encoding.GetEncoding(932).GetString(retByte)
             End If
 
             Tmp_Reply = Tmp_Data
@@ -539,9 +540,8 @@ Partial Module Module_Main
                         Array.Resize(retByte, retByte.Length + length)
                         Array.Copy(readByte, 0, retByte, count, readByte.Length)
                     End If
-                    ' In SSL mode the message is decoded with Encoding.Default, with no charset
-                    ' check.
-                    Tmp_Data = Text.Encoding.Default.GetString(retByte)
+                    ' Decoded as UTF-8 like the plain branch; the charset check follows the loops.
+                    Tmp_Data = Text.Encoding.UTF8.GetString(retByte)
                     intCount = intCount + 1
                     If (Tmp_Data.IndexOf(vbCrLf & "." & vbCrLf) + 1) > 0 Then Exit Do
                 Loop Until _stream.CanRead = False
@@ -580,7 +580,7 @@ Partial Module Module_Main
                         Array.Resize(retByte, retByte.Length + length)
                         Array.Copy(readByte, 0, retByte, count, readByte.Length)
                     End If
-                    Tmp_Data = Text.Encoding.Default.GetString(retByte)
+                    Tmp_Data = Text.Encoding.UTF8.GetString(retByte)
                     intCount = intCount + 1
                     If (Tmp_Data.IndexOf(vbCrLf & "." & vbCrLf) + 1) > 0 Then Exit Do
                 Loop Until _stream.CanRead = False
@@ -595,6 +595,10 @@ Partial Module Module_Main
                 ts.Close()
                 Exit Function
             End If
+            Select Case CheckCharset(Tmp_Data).ToLower()
+                Case "cp932", "shift_jis", ""
+                    Tmp_Data = Text.Encoding.GetEncoding(932).GetString(retByte)
+            End Select
 
             Tmp_Reply = Tmp_Data
 

@@ -12,7 +12,7 @@ Namespace Receive
 Friend Module Rx
     Public ReadOnly Box As String = Path.Combine(If(Environment.GetEnvironmentVariable("POP3_DIR"), "/tmp/callavel-pop3"), "mail", "alice")
     Public ReadOnly Port As String = If(Environment.GetEnvironmentVariable("POP3_PORT"), "11110")
-    Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "callavel-rx")
+    Public ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "callavel-rx-" & Process.GetCurrentProcess().Id)
     Public ReadOnly Target As String = Path.Combine(Work, "target.accdb")
     Public ReadOnly RuleFile As String = Path.Combine(App.UserData, "bppRule.nbs")
     Public ReadOnly LogFile As String = Path.Combine(App.UserData, "bppLog.nbs")
@@ -94,11 +94,12 @@ Public Class ReceiveTests
         Dim main = Setup(Orders)
         Put(Nothing, Mail("注文1", "Name: 山田" & vbLf & "Qty: 3" & vbLf & "Comment: 一行目" & vbLf & "二行目"), Mail("注文2", "Name: 佐藤" & vbLf & "Qty: 5"))
         Rule()
+        Rule("SettingName", "受信2", "SubjectMode", 1, "MailSubject", "注文2")
         Ui.Run(Sub() Ui.Click(main, "ToolStripButton1"))
-        Assert.Equal("1,注文1,2024/03/05 10:00:00,山田,3,一行目" & vbLf & "二行目|2,注文2,2024/03/05 10:00:00,佐藤,5,", Rows(Target, "SELECT * FROM T"))
-        Assert.Equal("1,0,注文1|2,0,注文2", Rows(LogFile, "SELECT MailNo,ErrorCode,HeaderSubject FROM receiveLog"))
-        Assert.Equal("受信処理を開始しました。,0|2通正常処理。,2", Rows(LogFile, "SELECT Result,rtnOK FROM eventLog"))
-        Ui.Run(Sub() Assert.Equal(2, main.ReceiveMailList.Items.Count))
+        Assert.Equal("1,注文1,2024/03/05 10:00:00,山田,3,一行目" & vbLf & "二行目|2,注文2,2024/03/05 10:00:00,佐藤,5,|3,注文2,2024/03/05 10:00:00,佐藤,5,", Rows(Target, "SELECT * FROM T"))
+        Assert.Equal("1,0,注文1|2,0,注文2|2,0,注文2", Rows(LogFile, "SELECT MailNo,ErrorCode,HeaderSubject FROM receiveLog"))
+        Assert.Equal("受信処理を開始しました。,0,|2通正常処理。,2,|受信処理を開始しました。,0,注文2|1通正常処理。,1,注文2", Rows(LogFile, "SELECT Result,rtnOK,subject FROM eventLog"))
+        Ui.Run(Sub() Assert.Equal(3, main.ReceiveMailList.Items.Count))
     End Sub
 
     <Theory>
@@ -286,16 +287,25 @@ Public Class ReceiveTests
     End Sub
 
     <Fact>
-    Public Sub AMissingTargetFileStopsTheRuleWithAMessage()
+    Public Sub AMissingTargetFileStopsTheRuleWithAMessageAndTheTimerWaits()
         Dim main = Setup(Orders)
         Put(Nothing, Mail("注文1", "Name: 山田"))
         Rule("FileName", Path.Combine(Work, "none.accdb"))
+        ClassRegistry.setConnectValue(1, 5, Now.ToString())
+        ClassRegistry.getConnectValue()
+        nextExecTime = Now.AddSeconds(-1)
         Ui.Answer(DialogResult.OK)
-        Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+        Ui.Run(Sub() Tick(main))
         Assert.Contains("none.accdb", Ui.Boxes(0))
         Assert.Equal("データベースファイルが存在しない可能性があります。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=2"))
         Assert.Equal(1, Kept())
-        Ui.Run(Sub() Assert.True(main.mnuMailGet.Enabled))
+        Assert.True(nextExecTime > Now.AddMinutes(4))
+        Ui.Run(Sub() main.Timer1.Enabled = False)
+    End Sub
+
+    ' The main form's timer handler, as the timer calls it.
+    Private Shared Sub Tick(ByVal main As F_Calvibex)
+        main.GetType().GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, {main.Timer1, EventArgs.Empty})
     End Sub
 
     <Fact>
@@ -330,7 +340,7 @@ Public Class ReceiveTests
         ClassRegistry.getConnectValue()
         nextExecTime = Now.AddSeconds(-1)
         Dim started = Now
-        Ui.Run(Sub() main.GetType().GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, {main.Timer1, EventArgs.Empty}))
+        Ui.Run(Sub() Tick(main))
         Assert.Equal("注文1", Rows(Target, "SELECT Subject FROM T"))
         Ui.Run(Sub()
                    Assert.Equal(mode <> 0, main.Timer1.Enabled)
