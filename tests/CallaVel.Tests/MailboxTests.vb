@@ -16,24 +16,30 @@ Namespace Receive
             Rule("SettingName", "ファイル", "ReceiveMethod", 1)
         End Sub
 
-        ' Opens the form from the main menu, chooses the rule, lists the mails, runs act and closes the form (QUIT).
+        ' Opens the form from the main menu, chooses the rule, lists the mails, runs act and closes the form (QUIT);
+        ' returns the boxes met.
         ' act runs after the modal handler has returned, so the boxes it opens are answered as queued; it
         ' records what it sees for the test to check afterwards.
-        Private Sub Maintain(ByVal act As Action(Of FMailDel))
+        Private Function Maintain(ByVal act As Action(Of FMailDel)) As List(Of String)
             Dim d As FMailDel = Nothing
             Ui.OnModalFirst(Sub(f)
                                 d = CType(f, FMailDel)
                                 d.SelectRule.SelectedItem = "保守"
                                 Ui.Click(d, "ToolStripButton1")
                                 d.BeginInvoke(Sub()
-                                                  act(d)
-                                                  d.Close()
+                                                  Try
+                                                      act(d)
+                                                  Finally
+                                                      d.Close()
+                                                  End Try
                                               End Sub)
                             End Sub)
             Ui.Run(Sub() Ui.Click(main, "mnuMailDel"))
+            Dim boxes = Ui.Boxes.ToList()
             ' A closed dialog is only hidden; disposed here so that Mono does not finalize it after GDI+ has shut down.
             Ui.Run(Sub() d.Dispose())
-        End Sub
+            Return boxes
+        End Function
 
         Private Shared Function Listed(ByVal d As FMailDel) As String
             Return String.Join("|", d.MailHeaderList.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(",", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Take(6).Select(Function(s) s.Text))))
@@ -85,7 +91,7 @@ Namespace Receive
             Prepare(12)
             Dim left = ""
             Ui.Answer(DialogResult.OK)
-            Maintain(Sub(d)
+            Dim boxes = Maintain(Sub(d)
                          d.MailHeaderList.Items(10).Selected = True
                          GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d.MailHeaderList, {New KeyEventArgs(Keys.Delete)})
                          For Each i In {0, 2, 11}
@@ -94,7 +100,7 @@ Namespace Receive
                          Ui.Click(d, "ToolStripButton4")
                          left = String.Join(",", d.MailHeaderList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                      End Sub)
-            Assert.StartsWith("削除するメールが選択されていないか、11件目以降", Ui.Boxes(1))
+            Assert.StartsWith("削除するメールが選択されていないか、11件目以降", boxes(1))
             Assert.Equal("2,4,5,6,7,8,9,10,11,12", left)
             Assert.Equal(10, Kept())
         End Sub
