@@ -9,6 +9,7 @@ Friend Module Ui
     Private host As Form
     Private ReadOnly handlers As New List(Of Action(Of Form))
     Private ReadOnly answering As New HashSet(Of Form)
+    Private handlerFailure As Exception
     ''' <summary>The text of every modal box met during the last Run, in order.</summary>
     Public ReadOnly Boxes As New List(Of String)
 
@@ -30,6 +31,11 @@ Friend Module Ui
         uiThread.IsBackground = True
         uiThread.Start()
         ready.WaitOne()
+        ' The message loop ends before the runner unloads the test domain, which otherwise times out.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub()
+                                                             host.BeginInvoke(New MethodInvoker(AddressOf Application.ExitThread))
+                                                             uiThread.Join(5000)
+                                                         End Sub
     End Sub
 
     ''' <summary>Queues what to do with the next modal form (a MessageBox or a dialog of the program).</summary>
@@ -64,6 +70,8 @@ Friend Module Ui
                     End Sub)
         Dim unused = handlers.Count
         handlers.Clear()
+        If failure Is Nothing Then failure = handlerFailure
+        handlerFailure = Nothing
         If failure IsNot Nothing Then Throw New Exception("UI action failed; boxes: " & String.Join(" | ", Boxes), failure)
         If unused > 0 Then Throw New Exception(unused & " expected modal box(es) did not appear; boxes: " & String.Join(" | ", Boxes))
     End Sub
@@ -72,19 +80,26 @@ Friend Module Ui
         Dim modal = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not answering.Contains(f))
         If modal Is Nothing Then Return
         answering.Add(modal)
-        Try
-            Boxes.Add(BoxText(modal))
-            If handlers.Count > 0 Then
-                Dim handler = handlers(0)
-                handlers.RemoveAt(0)
-                handler(modal)
-            Else
-                Boxes.Add("(unexpected, cancelled)")
-                modal.DialogResult = DialogResult.Cancel
-            End If
-        Finally
-            answering.Remove(modal)
-        End Try
+        Boxes.Add(BoxText(modal))
+        Dim handler As Action(Of Form) = Sub(f)
+                                             Boxes.Add("(unexpected, cancelled)")
+                                             f.DialogResult = DialogResult.Cancel
+                                         End Sub
+        If handlers.Count > 0 Then
+            handler = handlers(0)
+            handlers.RemoveAt(0)
+        End If
+        ' The handler runs after this tick, so that the boxes it opens are answered by later ticks.
+        modal.BeginInvoke(New MethodInvoker(Sub()
+                                                Try
+                                                    handler(modal)
+                                                Catch ex As Exception
+                                                    handlerFailure = ex
+                                                    modal.DialogResult = DialogResult.Cancel
+                                                Finally
+                                                    answering.Remove(modal)
+                                                End Try
+                                            End Sub))
     End Sub
 
     Private Function BoxText(ByVal f As Form) As String
