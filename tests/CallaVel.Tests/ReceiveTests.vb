@@ -139,8 +139,9 @@ Public Class ReceiveTests
         Dim body = "Name: 山田太郎"
         If cte = "base64" Then body = Convert.ToBase64String(enc.GetBytes(body))
         If cte = "quoted-printable" Then body = qp(enc.GetBytes(body)).Replace("=20", " ")
-        Put(enc, Mail(ew("注文です"), body, "Content-Type: text/plain; charset=" & charset & vbLf & "Content-Transfer-Encoding: " & cte).Replace("Taro <", ew("山田") & " <"))
-        Rule()
+        ' The 7bit mail names no charset: the rule's CharsetText gives it.
+        Put(enc, Mail(ew("注文です"), body, "Content-Type: text/plain" & If(cte = "7bit", "", "; charset=" & charset) & vbLf & "Content-Transfer-Encoding: " & cte).Replace("Taro <", ew("山田") & " <"))
+        Rule("ContentTypeCheck", 1, "CharsetText", charset)
         Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
         Assert.Equal("1,注文です,山田<taro@example.com>,山田太郎", Rows(Target, "SELECT * FROM T"))
     End Sub
