@@ -92,14 +92,14 @@ Namespace Receive
             Dim left = ""
             Ui.Answer(DialogResult.OK)
             Dim boxes = Maintain(Sub(d)
-                         d.MailHeaderList.Items(10).Selected = True
-                         GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d.MailHeaderList, {New KeyEventArgs(Keys.Delete)})
-                         For Each i In {0, 2, 11}
-                             d.MailHeaderList.Items(i).Selected = True
-                         Next
-                         Ui.Click(d, "ToolStripButton4")
-                         left = String.Join(",", d.MailHeaderList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
-                     End Sub)
+                                     d.MailHeaderList.Items(10).Selected = True
+                                     GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d.MailHeaderList, {New KeyEventArgs(Keys.Delete)})
+                                     For Each i In {0, 2, 11}
+                                         d.MailHeaderList.Items(i).Selected = True
+                                     Next
+                                     Ui.Click(d, "ToolStripButton4")
+                                     left = String.Join(",", d.MailHeaderList.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                 End Sub)
             Assert.StartsWith("削除するメールが選択されていないか、11件目以降", boxes(1))
             Assert.Equal("2,4,5,6,7,8,9,10,11,12", left)
             Assert.Equal(10, Kept())
