@@ -87,6 +87,7 @@ Namespace Receive
     End Module
 
     Public Class ReceiveTests
+        Implements IDisposable
         Private Const Orders As String = "CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), [Date] DATETIME, Name VARCHAR(50), Qty LONG, Comment MEMO TEXT)"
 
         <Fact>
@@ -302,6 +303,11 @@ Namespace Receive
             Assert.Equal(1, Kept())
             Assert.True(nextExecTime > Now.AddMinutes(4))
             Ui.Run(Sub() main.Timer1.Enabled = False)
+        End Sub
+
+        ' A later start by a new user keeps the timer mode in memory, so none is left behind.
+        Public Sub Dispose() Implements IDisposable.Dispose
+            autoConnectMode = 0
         End Sub
 
         ' The main form's timer handler, as the timer calls it.
