@@ -6,16 +6,19 @@ Imports Mono.Data.Sqlite
 
 Public Class RulesTests
     Implements IDisposable
-    Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "callavel-rules-" & Environment.UserName)
-    Private Shared ReadOnly Target As String = Path.Combine(Dir, "target.accdb")
-    Private Shared ReadOnly Eml As String = Path.Combine(Dir, "eml")
+    Private Shared Dir, Target, Eml As String
     Private Shared failure As Exception
     Private Shared ReadOnly Answering As HashSet(Of Form) = CType(GetType(Ui).GetField("answering", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), HashSet(Of Form))
 
-    ''' <summary>A new user with the main window open, an Access target (Orders, Items) and an empty .eml folder.</summary>
+    ''' <summary>
+    ''' A new user with the main window open, an Access target (Orders, Items) and an empty .eml folder, in a new
+    ''' folder (a target that the program still holds open is not reused).
+    ''' </summary>
     Private Shared Function Setup() As CallaVel.F_Calvibex
         App.NewUser()
-        If Directory.Exists(Dir) Then Directory.Delete(Dir, True)
+        Dir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "rules", Guid.NewGuid().ToString("N"))
+        Target = Path.Combine(Dir, "target.accdb")
+        Eml = Path.Combine(Dir, "eml")
         Directory.CreateDirectory(Eml)
         SqliteConnection.CreateFile(Target)
         Sql(Target, "CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), Qty LONG, Comment MEMO TEXT)")
@@ -227,10 +230,11 @@ Public Class RulesTests
         Dim r = Saved().Single()
         Assert.Equal({"受注POP", "Order", "127.0.0.1", "alice", "110", "1", Target, "Orders", "2", "True", "Items", "ID", "OrderID", Dir, "Comment", "True", "calla@example.com", "admin@example.com", "calla", "587"},
                      {"SettingName", "MailSubject", "Pop3Server", "Pop3Account", "Pop3Port", "dbFileType", "FileName", "TableName", "TableMode", "subTableFlag", "subTableName", "subLinkName", "mainLinkName", "AttachFolder", "AttachField1", "SendErrorMail", "FromAddress", "ToAddress", "SMTPAccount", "SMTPPort"}.Select(Function(c) r(c).ToString()))
-        For Each c In {"Pop3Password", "dbPassword", "SMTPPasswd"}
-            Assert.NotEqual("", r(c))
+        For Each c In {"Pop3Password=secret", "dbPassword=dbpw", "SMTPPasswd=smtppw"}
+            Dim kv = c.Split("="c)
+            Assert.NotEqual(kv(1), r(kv(0)))
+            Assert.Equal(kv(1), Plain(r(kv(0))))
         Next
-        Assert.Equal({"secret", "dbpw", "smtppw"}, {Plain(r("Pop3Password")), Plain(r("dbPassword")), Plain(r("SMTPPasswd"))})
     End Sub
 
     <Fact>
@@ -246,6 +250,7 @@ Public Class RulesTests
         Assert.Equal("山田", o("Name"))
         Assert.Equal(3L, o("Qty"))
     End Sub
+
     <Fact>
     Public Sub EditShowsTheRuleAsSavedAndOkUpdatesIt()
         Dim main = Setup()
