@@ -50,7 +50,7 @@ Partial Module Module_Main
             ' elements throws, and the outer Catch turns that into DB_UNKNOWN.
             If CollateFldName = MarkFldName Then
                 Select Case dbFileTypeFlag
-                    Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL
+                    Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL, 20, 21
                         sqlText = "UPDATE [" & (Trim(tableName)) & "] SET [" &
                             MarkFldName & "]=? WHERE [" &
                             CollateFldName & "]=?"
@@ -63,7 +63,7 @@ Partial Module Module_Main
                         sqlParams = New String() {TmpCollateMembers(0).Trim, TmpCollateMembers(1).Trim}
                         q = q + 1
 
-                    Case 40
+                    Case 40, 50
                         sqlText = "UPDATE " & (Trim(tableName)) & " SET " &
                             MarkFldName & "=? WHERE " &
                             CollateFldName & "=?"
@@ -79,7 +79,7 @@ Partial Module Module_Main
                 End Select
 
                 Select Case dbFileTypeFlag
-                    Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30
+                    Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30, 20, 21
 
                         Dim Connect As New OleDbConnection(setConnectionString)
                         Try
@@ -155,7 +155,7 @@ Partial Module Module_Main
                     F_Calvibex.lblState.Refresh()
 
                     Select Case dbFileTypeFlag
-                        Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL
+                        Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL, 20, 21
                             sqlText = "UPDATE [" & (Trim(tableName)) & "] SET [" &
                          MarkFldName & "]= 1 WHERE [" &
                             CollateFldName & "]=?"
@@ -171,7 +171,7 @@ Partial Module Module_Main
                             sqlParams = New String() {TmpCollateMembers(il).Trim}
                             q = q + 1
 
-                        Case 40
+                        Case 40, 50
                             sqlText = "UPDATE " & (Trim(tableName)) & " SET " &
                             MarkFldName & "= 1 WHERE " &
                             CollateFldName & "=?"
@@ -187,7 +187,7 @@ Partial Module Module_Main
                     End Select
 
                     Select Case dbFileTypeFlag
-                        Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30
+                        Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30, 20, 21
 
                             Dim Connect As New OleDbConnection(setConnectionString)
                             Try
@@ -281,7 +281,7 @@ Partial Module Module_Main
         Try
 
             Select Case dbFileTypeFlag
-                Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL
+                Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL, 20, 21
                     sqlText = "UPDATE [" & (tableName.Trim) & "] SET [" &
                  MarkFldName & "]= 1 WHERE [" &
                     CollateFldName & "]=?"
@@ -293,7 +293,7 @@ Partial Module Module_Main
                     CollateFldName & "=?"
                     q = q + 1
 
-                Case 40
+                Case 40, 50
                     sqlText = "UPDATE " & (tableName.Trim) & " SET " &
                     MarkFldName & "= 1 WHERE " &
                     CollateFldName & "=?"
@@ -308,7 +308,7 @@ Partial Module Module_Main
             End Select
 
             Select Case dbFileTypeFlag
-                Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30
+                Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30, 20, 21
 
                     Dim Connect As New OleDbConnection(setConnectionString)
                     Try
