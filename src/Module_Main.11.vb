@@ -138,7 +138,7 @@ Partial Module Module_Main
                                     End Try
                                 End If
                             Case OleDbType.Double
-                                If dbFileTypeFlag = 40 Then
+                                If dbFileTypeFlag = 40 Or dbFileTypeFlag = 50 Then
                                     Try
                                         drow(fieldName) = CDate(fieldData(intCou))
                                         intRecCount += 1
@@ -468,9 +468,9 @@ Partial Module Module_Main
                                     strLabel2 = strLabel2 & "," & "?"
                                 End If
                             End If
-                        ' Flags 30 and 40 use bare names here, and all others use brackets.
+                        ' Flags 30, 40 and 50 use bare names here, and all others use brackets.
                         Case OdbcType.NText 'ntext
-                            If dbFileTypeFlag = 40 Or dbFileTypeFlag = 30 Then
+                            If dbFileTypeFlag = 40 Or dbFileTypeFlag = 50 Or dbFileTypeFlag = 30 Then
                                 If strLabel = "" Then
                                     strLabel = fieldName
                                     strLabel2 = "?"
@@ -496,9 +496,9 @@ Partial Module Module_Main
                                 strLabel = strLabel & "," & fieldName
                                 strLabel2 = strLabel2 & "," & "?"
                             End If
-                        ' Flags 30 and 40 use bare names, and all others use brackets.
+                        ' Flags 30, 40 and 50 use bare names, and all others use brackets.
                         Case Else
-                            If dbFileTypeFlag = 40 Or dbFileTypeFlag = 30 Then
+                            If dbFileTypeFlag = 40 Or dbFileTypeFlag = 50 Or dbFileTypeFlag = 30 Then
                                 If strLabel = "" Then
                                     strLabel = fieldName
                                     strLabel2 = "?"
