@@ -96,11 +96,11 @@ Partial Module Module_Main
                                 Catch ex As Exception
                                 End Try
                             Case 5
-                                ' With flag 40, code 5 is stored as a date, 6 as Decimal, 11 and
+                                ' With flags 40 and 50, code 5 is stored as a date; with 40, 6 as Decimal, 11 and
                                 ' 12 as text and 14 as Double; for other flags the same codes mean
                                 ' Double, currency, Boolean, text and Decimal. The code value
                                 ' alone does not fix the type.
-                                If dbFileTypeFlag = 40 Then
+                                If dbFileTypeFlag = 40 Or dbFileTypeFlag = 50 Then
                                     Try
                                         ' CDate parses with the current culture, so the same
                                         ' header text can give a different date, or fail, under
@@ -447,7 +447,7 @@ Partial Module Module_Main
                                 End If
                             End If
                         Case 12
-                            If dbFileTypeFlag = 40 Then
+                            If dbFileTypeFlag = 40 Or dbFileTypeFlag = 50 Then
                                 If strInsertFld = "" Then
                                     strInsertFld = ColName
                                     strInsertVal = "?"
@@ -473,7 +473,7 @@ Partial Module Module_Main
                                 strInsertVal = strInsertVal & ",?"
                             End If
                         Case Else
-                            If dbFileTypeFlag = 40 Then
+                            If dbFileTypeFlag = 40 Or dbFileTypeFlag = 50 Then
                                 If strInsertFld = "" Then
                                     strInsertFld = ColName
                                     strInsertVal = "?"
@@ -560,7 +560,7 @@ Partial Module Module_Main
 
                     strInsertSQL = "INSERT INTO " & MainTableName & " (" & strInsertFld & ") VALUES (" & strInsertVal & ")"
                     ' Flags 40 and 50 go through ODBC, which also binds "?" by position; the
-                    ' column conversions above treat only 40 specially, not 50.
+                    ' column conversions above treat 40 specially, and 50 only for code 5 and bare names.
                     Dim cmd As New System.Data.Odbc.OdbcConnection(setConnectionString())
                     cmd.Open()
                     Dim rs As New System.Data.Odbc.OdbcCommand(strInsertSQL, cmd)
