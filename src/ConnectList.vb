@@ -587,7 +587,7 @@ Friend Class ConnectList
                     mySeleCmd = Nothing
 
                     ' テーブルからレコード数を取得する
-                    mySeleCmd = "SELECT Count(*) FROM " & tableName
+                    mySeleCmd = "SELECT Count(*) FROM " & If(dbFileTypeFlag = 10 Or dbFileTypeFlag = 11, "[" & tableName & "$]", tableName)
                     ' The count only has to come back without an error. Any failure from building
                     ' the connection string onward lands in Catch and marks the row 不可.
                     cntCmd.CommandText = mySeleCmd
