@@ -11,7 +11,7 @@ Public Class AccessToolsTests
         App.NewUser()
         main = App.Start()
         File.Delete(Target)
-        Db.Sql(Target, "CREATE TABLE A (x VARCHAR(10))")
+        OutDb.Sql(Target, "CREATE TABLE A (x VARCHAR(10))")
     End Sub
 
     ' The table's columns as the receive reads them: GetSchemaTable of SELECT * through the program's Access stand-in;
@@ -35,30 +35,30 @@ Public Class AccessToolsTests
     ' ACCESSファイル設定 from the main menu with Target chosen through 参照, then steps; the handlers queued before answer
     ' the boxes that steps open.
     Private Sub Edit(ByVal steps As Action(Of Form))
-        Ui.OnModalFirst(Db.Choose(Target))
-        Ui.OnModalFirst(Sub(f) Db.Later(f, Sub()
+        Ui.OnModalFirst(OutDb.Choose(Target))
+        Ui.OnModalFirst(Sub(f) OutDb.Later(f, Sub()
                                                Ui.Click(f, "OpenFileDialog_OpenButton")
                                                steps(f)
                                                Ui.Click(f, "Command_Ok")
                                            End Sub))
-        Db.Menu(main, "mnuAccdbSet")
+        OutDb.Menu(main, "mnuAccdbSet")
     End Sub
 
     <Fact>
     Public Sub NewFileIsMadeWithItsFirstTableAndOpenedForSettings()
         Dim opened = ""
         File.Delete(Target)
-        Ui.OnModal(Sub(f) Db.Later(f, Sub()
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
                                           Ui.Click(f, "SaveFileDialog_OpenButton")
                                           Ui.Ctl(Of TextBox)(f, "AccessTableName").Text = "Orders"
                                           Ui.Click(f, "MakeAccessFile")
                                       End Sub))
-        Ui.OnModal(Db.Choose(Target))
+        Ui.OnModal(OutDb.Choose(Target))
         Ui.OnModal(Sub(f)
                        opened = Ui.Ctl(Of TextBox)(f, "AccessFile").Text & "|" & Ui.Ctl(Of ComboBox)(f, "AccessTable").Text
                        Ui.Click(f, "Command_Ok")
                    End Sub)
-        Db.Menu(main, "mnuAccdbFile")
+        OutDb.Menu(main, "mnuAccdbFile")
         Assert.Equal(Target & "|Orders", opened)
         Assert.Equal({"Orders"}, Names(Nothing))
     End Sub
@@ -112,7 +112,7 @@ Public Class AccessToolsTests
 
     <Fact>
     Public Sub AddingAFieldRefusesNoFileNoTableAndNoName()
-        Ui.OnModal(Sub(f) Db.Later(f, Sub()
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
                                           Ui.Click(f, "addField")
                                           Ui.Ctl(Of TextBox)(f, "AccessFile").Text = Target
                                           Ui.Click(f, "addField")
@@ -121,7 +121,7 @@ Public Class AccessToolsTests
                                           Ui.Click(f, "Command_Ok")
                                       End Sub))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
-        Db.Menu(main, "mnuAccdbSet")
+        OutDb.Menu(main, "mnuAccdbSet")
         Assert.Equal({"ファイル名を指定してください。", "テーブル名が指定されていません", "追加するフィールド名が指定されていません"}, Ui.Boxes.Skip(1))
     End Sub
 
@@ -130,7 +130,7 @@ Public Class AccessToolsTests
         Dim eml = Path.Combine(Path.GetTempPath(), "outdb-sample.eml")
         File.WriteAllText(eml, String.Join(vbCrLf, "From: a@example.com", "Subject: order", "Content-Type: text/plain; charset=us-ascii", "",
                                            "Name: Taro", "E-Mail: taro@example.com", "no label here", ""))
-        Ui.OnModal(Sub(f) Db.Later(f, Sub()
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
                                           Ui.Click(f, "OpenFileDialog_OpenButton")
                                           Ui.Ctl(Of ComboBox)(f, "TargetTable").SelectedItem = "A"
                                           Ui.Click(f, "OpenFileDialog2_OpenButton")
@@ -138,10 +138,10 @@ Public Class AccessToolsTests
                                           Ui.Click(f, "addField")
                                           Ui.Click(f, "Command_Ok")
                                       End Sub))
-        Ui.OnModal(Db.Choose(Target))
-        Ui.OnModal(Db.Choose(eml))
+        Ui.OnModal(OutDb.Choose(Target))
+        Ui.OnModal(OutDb.Choose(eml))
         Ui.Answer(DialogResult.OK)
-        Db.Menu(main, "mnuAddField")
+        OutDb.Menu(main, "mnuAddField")
         Assert.Equal("データベースにフィールドを追加しました。", Ui.Boxes.Last())
         Assert.Equal({"x|202|10", "Name|202|255", "E_Mail|202|255"}, Schema("A").Rows.Cast(Of DataRow).Select(Function(r) r("ColumnName") & "|" & r("ProviderType") & "|" & r("ColumnSize")))
     End Sub

@@ -12,15 +12,15 @@ Public Class OutputDbTests
         App.NewUser()
         main = App.Start()
         File.Delete(Target)
-        Db.Sql(Target, "CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), Sent BIT NOT NULL ON CONFLICT REPLACE DEFAULT 0)",
+        OutDb.Sql(Target, "CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), Sent BIT NOT NULL ON CONFLICT REPLACE DEFAULT 0)",
                "INSERT INTO Orders (Name, Sent) VALUES (' a ', 1), ('b', 0), ('b', 1), ('b', 0), ('c', 1)")
-        Db.Sql(CallaVel.Module_Main.defNbitFile.Replace("\", "/"), "INSERT INTO ConnectRule (SettingName, dbFileType, FileName, TableName) VALUES ('out', 1, '" & Target & "', 'Orders')")
+        OutDb.Sql(CallaVel.Module_Main.defNbitFile.Replace("\", "/"), "INSERT INTO ConnectRule (SettingName, dbFileType, FileName, TableName) VALUES ('out', 1, '" & Target & "', 'Orders')")
     End Sub
 
     ' Opens the menu from the main form, chooses the rule, its table and the field as a user does, runs act on it and
     ' closes it; the handlers queued before answer what act opens.
     Private Sub Open(ByVal field As String, ByVal act As Action(Of Form))
-        Ui.OnModalFirst(Sub(m) Db.Later(m, Sub()
+        Ui.OnModalFirst(Sub(m) OutDb.Later(m, Sub()
                                                 Ui.Ctl(Of ComboBox)(m, "TargetSetting").SelectedItem = "out"
                                                 Ui.Ctl(Of ComboBox)(m, "TargetTable").SelectedIndex = 0
                                                 Dim fields = Ui.Ctl(Of ComboBox)(m, "TargetField")
@@ -30,11 +30,11 @@ Public Class OutputDbTests
                                                 act(m)
                                                 Ui.Click(m, "Cancel")
                                             End Sub))
-        Db.Menu(main, "mnuLookdb")
+        OutDb.Menu(main, "mnuLookdb")
     End Sub
 
     Private Function Ids() As String
-        Return Db.Query(Target, "SELECT group_concat(ID) FROM (SELECT ID FROM Orders ORDER BY ID)")
+        Return OutDb.Query(Target, "SELECT group_concat(ID) FROM (SELECT ID FROM Orders ORDER BY ID)")
     End Function
 
     ' Deletes the grid's current row, then all the form shows, each confirmed.
@@ -58,7 +58,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub AllRowsAreShownAndTheSelectedRowThenAllRowsAreDeleted()
-        Ui.OnModal(Sub(f) Db.Later(f, Sub()
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
                                           Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
                                           grid.CurrentCell = grid.Rows(1).Cells(0)
                                           DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5")
@@ -70,7 +70,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub DuplicateRowsOfTheFieldAreShownAndDeleted()
-        Ui.OnModal(Sub(f) Db.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5")))
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5")))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Name", Sub(m) Ui.Click(m, "DupliRecord"))
         Assert.Equal("1,5", Ids())
@@ -78,7 +78,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub TrueRowsOfAYesNoFieldAreShownAndDeleted()
-        Ui.OnModal(Sub(f) Db.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5")))
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5")))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Sent", Sub(m) Ui.Click(m, "TrueRecord"))
         Assert.Equal("2,4", Ids())
@@ -95,7 +95,7 @@ Public Class OutputDbTests
     Public Sub TheTableIsExportedToCsv()
         Dim csv = Path.Combine(Path.GetTempPath(), "outdb.csv")
         File.Delete(csv)
-        Ui.OnModal(Db.Choose(csv))
+        Ui.OnModal(OutDb.Choose(csv))
         Ui.Answer(DialogResult.OK)
         Open("", Sub(m) Ui.Click(m, "CsvExport"))
         Assert.Equal("ID,Name,Sent|1, a ,True|2,b,False", String.Join("|", File.ReadAllLines(csv, Encoding.GetEncoding(932)).Take(3)))
@@ -105,12 +105,12 @@ Public Class OutputDbTests
     Public Sub SpacesAreTrimmedFromTheField()
         Ui.Answer(DialogResult.OK)
         Open("Name", Sub(m) Ui.Click(m, "DataTrim"))
-        Assert.Equal("a", Db.Query(Target, "SELECT Name FROM Orders WHERE ID = 1"))
+        Assert.Equal("a", OutDb.Query(Target, "SELECT Name FROM Orders WHERE ID = 1"))
     End Sub
 End Class
 
 ' The target files as SQLite sees them (the Access stand-in's storage), and the file dialogs answered as a user does.
-Friend Module Db
+Friend Module OutDb
     Private failure As Exception
 
     ' Mono fires no timer tick while a tick runs, so a box opened inside a queued handler would never be answered: the
