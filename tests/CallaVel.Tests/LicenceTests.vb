@@ -38,7 +38,7 @@ Public Class LicenceTests
 
     ''' <summary>Answers a notice or message box with its OK (DialogTrialEnd: ライセンス登録モードで開く).</summary>
     Private Shared Sub Ok(ByVal f As Form)
-        If TypeOf f Is CallaVel.DialogTrial OrElse TypeOf f Is CallaVel.DialogTrialEnd OrElse TypeOf f Is CallaVel.AboutVersion Then
+        If TypeOf f Is CallaVel.DialogTrial OrElse TypeOf f Is CallaVel.DialogTrialEnd Then
             Ui.Click(f, "OK_Button")
         Else
             f.DialogResult = DialogResult.OK
@@ -130,6 +130,7 @@ Public Class LicenceTests
             App.Close()
         Next
     End Sub
+
     <Fact>
     Public Sub TheWindowIsRestoredAndExitSavesItAndEnds()
         If IsChild Then
