@@ -115,6 +115,8 @@ Public Class OtherDbTests
         End Using
     End Sub
 
+    ' MySQL through MariaDB's driver reports text columns as VarChar (22), which the code leaves out; PostgreSQL folds
+    ' names to lower case, so the mail's Subject and Date labels name no column. TableMode 3 reads Date in this zone.
     <Theory>
     <InlineData(10, "注文,山田,3,2024/03/05 10:00:00", Nothing)>
     <InlineData(11, "注文,山田,3,2024/03/05 10:00:00", Nothing)>
