@@ -4,6 +4,12 @@ Imports System.Runtime.InteropServices
 Imports System.Data.OleDb
 Partial Friend Class FDupliData
     Inherits System.Windows.Forms.Form
+
+    ' Disposed, so that the menu opens a new window each time: under Mono the grid of a window shown
+    ' again hangs while it rebinds.
+    Private Sub FDupliData_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.Dispose()
+    End Sub
     Dim dtSetLog As New DataSet("DupliData")
 
     Dim strdbInfo1 As String

@@ -6,6 +6,12 @@ Imports VB = Microsoft.VisualBasic
 Friend Class FLookDb
     Inherits System.Windows.Forms.Form
 
+    ' Disposed, so that the menu opens a new window each time: under Mono the grid of a window shown
+    ' again hangs while it rebinds.
+    Private Sub FLookDb_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.Dispose()
+    End Sub
+
     'エクスポート
     Private Const acExport As Short = 1
 

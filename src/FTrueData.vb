@@ -5,6 +5,12 @@ Imports System.Data.OleDb
 
 Partial Friend Class FTrueData
     Inherits System.Windows.Forms.Form
+
+    ' Disposed, so that the menu opens a new window each time: under Mono the grid of a window shown
+    ' again hangs while it rebinds.
+    Private Sub FTrueData_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.Dispose()
+    End Sub
     Private dtSetLog As New DataSet("TrueData")
     Dim strdbInfo1 As String
     Dim strdbInfo2 As String

@@ -69,6 +69,20 @@ Public Class OutputDbTests
     End Sub
 
     <Fact>
+    Public Sub AllRowsAreShownAgainWhenOpenedASecondTime()
+        For i = 1 To 2
+            Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
+                                              Assert.Equal(5, Ui.Ctl(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                                              Ui.Click(f, "mnuExit")
+                                          End Sub))
+        Next
+        Open("", Sub(m)
+                     Ui.Click(m, "LookDb")
+                     Ui.Click(m, "LookDb")
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DuplicateRowsOfTheFieldAreShownAndDeleted()
         Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5")))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
