@@ -82,7 +82,7 @@ Module SubTable2
                             End If
                         Next tmpS
                         If Mid(tmpData, Pos - 2, 2) = Chr(13) & Chr(10) Then
-                            tmpText = Mid(tmpData, Pos, sub2EndPos - Pos) ''一个邮件区域的数据
+                            tmpText = Mid(tmpData, Pos, sub2EndPos - Pos + If(sub2EndPos = Len(tmpData), 1, 0)) ''一个邮件区域的数据
                             Call setSubTextData2(tmpText) ''邮件区域的各区内容的设置
 
 

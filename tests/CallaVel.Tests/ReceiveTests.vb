@@ -205,6 +205,27 @@ Namespace Receive
         End Sub
 
         <Fact>
+        Public Sub SubTable2RowOfTheLastItemOfAnEmlIsStored()
+            Dim main = Setup("CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
+                "CREATE TABLE Items (ID INTEGER PRIMARY KEY AUTOINCREMENT, OrderID LONG, Item VARCHAR(50), Price LONG);" &
+                "CREATE TABLE Notes (ID INTEGER PRIMARY KEY AUTOINCREMENT, ItemID LONG, Note VARCHAR(50))")
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            File.WriteAllText(Path.Combine(Work, "main.csv"), """氏名："",""Name""" & vbCrLf)
+            File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf & """単価："",""Price""" & vbCrLf)
+            File.WriteAllText(Path.Combine(Work, "s2.csv"), """メモ："",""Note""" & vbCrLf)
+            File.WriteAllText(Path.Combine(dir, "1.eml"), Mail("注文", "氏名：木村" & vbLf & "品名：ペン" & vbLf & "単価：100" & vbLf & "メモ：青" & vbLf &
+                                                               "品名：インク" & vbLf & "単価：200" & vbLf & "メモ：黒").Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir, "TableName", "Orders", "TableMode", 2, "Separator", 11, "ExcelFileName", Path.Combine(Work, "main.csv"),
+                 "subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "Items", "subLinkName", "ID", "mainLinkName", "OrderID",
+                 "subTableFlag2", 1, "subExcelFileName2", Path.Combine(Work, "s2.csv"), "subTableName2", "Notes", "subTable2LinkName", "ID", "subTable1LinkName", "ItemID")
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("1,1,青|2,2,黒", Rows(Target, "SELECT * FROM Notes"))
+            Assert.Equal("", Rows(LogFile, "SELECT ErrorCode FROM errorLog"))
+            Assert.Equal("1通正常処理。,1,0", Rows(LogFile, "SELECT Result,rtnOK,rtnNG FROM eventLog WHERE rtnOK+rtnNG>0"))
+        End Sub
+
+        <Fact>
         Public Sub AttachmentsAreSavedAndTheirPathsStored()
             Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), File1 VARCHAR(255), File2 VARCHAR(255))")
             Dim part = Function(type As String, name As String, b64 As String) "--b1" & vbLf & "Content-Type: " & type & "; name=""" & name & """" & vbLf &
