@@ -69,10 +69,10 @@ Partial Module Module_Main
                     If bracketFlag = 0 Then
                         Dim fieldName As String = DBField(i).name.Trim()
                         Dim keyName As String = tmpStr.Substring(0, pos).TrimEnd()
-                        ' A label matches the field name exactly, with a leading underscore, or
+                        ' A label matches the field name in any case, with a leading underscore, or
                         ' with its hyphens turned into underscores, so "Reply-To" matches a field
-                        ' named "Reply-To", "_Reply-To" or "Reply_To".
-                        If fieldName = keyName Or fieldName = "_" & keyName Or fieldName = Replace(keyName, "-", "_") Then
+                        ' named "reply-to", "_Reply-To" or "Reply_To".
+                        If LCase(fieldName) = LCase(keyName) Or LCase(fieldName) = "_" & LCase(keyName) Or LCase(fieldName) = Replace(LCase(keyName), "-", "_") Then
                             ' With PickOutFlag 0 the stored header strings are used as they are;
                             ' otherwise From, To and Reply-To are reduced by AddressPickOut.
                             If PickOutFlag = 0 Then
@@ -162,7 +162,7 @@ Partial Module Module_Main
                         ' Mid is 1-based: for "[Name]text" pos is 5, and Mid(..., 2, 4) gives
                         ' "Name".
                         Dim bracketKey As String = RTrim(Mid(LTrim(tmpStr), 2, pos - 1))
-                        If bracketName = bracketKey Or bracketName = "_" & bracketKey Or bracketName = Replace(bracketKey, "-", "_") Then
+                        If LCase(bracketName) = LCase(bracketKey) Or LCase(bracketName) = "_" & LCase(bracketKey) Or LCase(bracketName) = Replace(LCase(bracketKey), "-", "_") Then
                             If i = fieldCount - 1 Then
                                 If getMailStr(DBField(i).name, DBField(i).Type, DBField(i).Size, 2, workStr, "") = 0 Then
                                     fieldData(i) = workStr.Trim(New Char() {" "c, "　"c})

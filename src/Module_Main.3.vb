@@ -550,7 +550,7 @@ Partial Module Module_Main
                         ' can run a second time here. This second execution only reads column
                         ' metadata through GetSchemaTable.
                         ODBCReader = ODBCAdapt.SelectCommand.ExecuteReader()
-                        schema = ODBCReader.GetSchemaTable()
+                        schema = OdbcTextTypes(ODBCReader.GetSchemaTable())
                         ODBCReader.Close()
 
 
@@ -585,7 +585,7 @@ Partial Module Module_Main
 
                             Dim ODBCReader1 As OdbcDataReader
                             ODBCReader1 = ODBCAdapt1.SelectCommand.ExecuteReader()
-                            schema1 = ODBCReader1.GetSchemaTable()
+                            schema1 = OdbcTextTypes(ODBCReader1.GetSchemaTable())
                             ODBCReader1.Close()
 
                         Catch ex As Exception
@@ -617,7 +617,7 @@ Partial Module Module_Main
 
                                 Dim ODBCReader2 As OdbcDataReader
                                 ODBCReader2 = ODBCAdapt2.SelectCommand.ExecuteReader()
-                                schema2 = ODBCReader2.GetSchemaTable()
+                                schema2 = OdbcTextTypes(ODBCReader2.GetSchemaTable())
 
                                 ODBCReader2.Close()
 
@@ -920,5 +920,21 @@ Partial Module Module_Main
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' The MariaDB ODBC driver reports text columns as VarChar, Text and Char, which the writers
+    ''' leave out; they are turned into the NVarChar, NText and NChar that the writers fill.
+    ''' </summary>
+    Private Function OdbcTextTypes(ByVal table As DataTable) As DataTable
+        table.Columns("ProviderType").ReadOnly = False
+        For Each r As DataRow In table.Rows
+            Select Case r("ProviderType")
+                Case OdbcType.VarChar : r("ProviderType") = OdbcType.NVarChar
+                Case OdbcType.Text : r("ProviderType") = OdbcType.NText
+                Case OdbcType.Char : r("ProviderType") = OdbcType.NChar
+            End Select
+        Next
+        Return table
+    End Function
 
 End Module

@@ -115,16 +115,15 @@ Public Class OtherDbTests
         End Using
     End Sub
 
-    ' MySQL through MariaDB's driver reports text columns as VarChar (22), which the code leaves out; PostgreSQL folds
-    ' names to lower case, so the mail's Subject and Date labels name no column. TableMode 3 reads Date in this zone.
+    ' TableMode 3 reads Date in this zone.
     <Theory>
     <InlineData(10, "注文,山田,3,2024/03/05 10:00:00", Nothing)>
     <InlineData(11, "注文,山田,3,2024/03/05 10:00:00", Nothing)>
     <InlineData(20, "注文,山田,3,2024/03/05 10:00:00", "注文,2024/03/05 01:00:00,本文")>
     <InlineData(21, "注文,山田,3,2024/03/05 10:00:00", "注文,2024/03/05 01:00:00,本文")>
     <InlineData(30, "注文,山田,3,2024/03/05 10:00:00", "注文,2024/03/05 01:00:00,本文")>
-    <InlineData(40, ",,3,2024/03/05 10:00:00", ",2024/03/05 1:00:00,本文")>
-    <InlineData(50, ",山田,3,", "注文,2024/03/05 1:00:00,本文")>
+    <InlineData(40, "注文,山田,3,2024/03/05 10:00:00", "注文,2024/03/05 1:00:00,本文")>
+    <InlineData(50, "注文,山田,3,2024/03/05 10:00:00", "注文,2024/03/05 1:00:00,本文")>
     Public Sub ReceiveWritesTheMailByEachTableModeAndTheCheckCountsTheRows(ByVal dbType As Integer, ByVal t As String, ByVal m As String)
         Setup(dbType)
         Rule("r1", "name: 山田" & vbLf & "qty: 3", "TableName", "t")
