@@ -123,7 +123,7 @@ setConnString(strdbInfo1, strdbInfo1, strdbInfo2, strdbUserid, strdbPasswd)
             End Select
             accessNewCommand.ExecuteNonQuery()
             ' DataGridViewクリアー
-            DataGridView1.DataSource = ""
+            DataGridView1.DataSource = Nothing
             DataGridView1.Refresh()
             MessageBox.Show("全てのデータを削除しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch exc As Exception
@@ -176,7 +176,11 @@ setConnString(strdbInfo1, strdbInfo1, strdbInfo2, strdbUserid, strdbPasswd)
         End If
         Dim r As Integer
         r = Me.DataGridView1.CurrentRow.Index
-        Me.DataGridView1.Rows.RemoveAt(r)
+        ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
+        ' the binding manager removes the table row on both.
+        ' A cell left in edit would have Mono's grid drop the row below instead of this one.
+        Me.DataGridView1.CancelEdit()
+        BindingContext(Me.DataGridView1.DataSource).RemoveAt(r)
 
     End Sub
 

@@ -94,7 +94,7 @@ Friend Class FErrorLog
                 ' With no WHERE clause, every log row is removed.
                 cmd.CommandText = "DELETE From errorLog"
                 cmd.ExecuteNonQuery()
-                DataGridView1.DataSource = ""
+                DataGridView1.DataSource = Nothing
                 DataGridView1.Refresh()
                 MessageBox.Show("エラーメールログを全て削除しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Catch ex As Exception
@@ -139,6 +139,8 @@ Friend Class FErrorLog
         '選択中の行をグリッドから削除する
         ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
         ' the binding manager removes the table row on both.
+        ' A cell left in edit would have Mono's grid drop the row below instead of this one.
+        DataGridView1.CancelEdit()
         BindingContext(DataGridView1.DataSource).RemoveAt(rowindex)
     End Sub
 

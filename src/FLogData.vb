@@ -172,6 +172,8 @@ Friend Class FLogData
 		selectedRow = DataGridView1.CurrentRow.Index
 		' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
 		' the binding manager removes the table row on both.
+		' A cell left in edit would have Mono's grid drop the row below instead of this one.
+		DataGridView1.CancelEdit()
 		BindingContext(DataGridView1.DataSource).RemoveAt(selectedRow)
 		
 	End Sub

@@ -104,7 +104,7 @@ Friend Class FLookDb
             objCmd.ExecuteNonQuery()
 
             ' Unbinds the grid instead of re-querying, leaving it blank.
-            Me.DataGridView1.DataSource = ""
+            Me.DataGridView1.DataSource = Nothing
             Me.DataGridView1.Refresh()
 
             MessageBox.Show("全てのデータを削除しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -168,7 +168,11 @@ Friend Class FLookDb
         End If
 
         i = Me.DataGridView1.CurrentRow.Index '現在のカーソルの行の番号が "i" に入る
-        Me.DataGridView1.Rows.RemoveAt(i) 'そのカーソルのある行をグリッドから消す
+        ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
+        ' the binding manager removes the table row on both.
+        ' A cell left in edit would have Mono's grid drop the row below instead of this one.
+        Me.DataGridView1.CancelEdit()
+        BindingContext(Me.DataGridView1.DataSource).RemoveAt(i) 'そのカーソルのある行をグリッドから消す
 
     End Sub
 

@@ -88,6 +88,8 @@ Public Class FReceiveLog
         End If
         ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
         ' the binding manager removes the table row on both.
+        ' A cell left in edit would have Mono's grid drop the row below instead of this one.
+        DataGridView1.CancelEdit()
         BindingContext(DataGridView1.DataSource).RemoveAt(DataGridView1.CurrentRow.Index)
     End Sub
 

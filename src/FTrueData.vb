@@ -111,7 +111,7 @@ Partial Friend Class FTrueData
                     cm.CommandText = "DELETE FROM " & strdbTable & " WHERE " & strdbField & " = 1"
             End Select
             cm.ExecuteNonQuery()
-            DataGridView1.DataSource = ""
+            DataGridView1.DataSource = Nothing
             DataGridView1.Refresh()
             MessageBox.Show("全てのデータを削除しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex2 As Exception
@@ -171,7 +171,11 @@ Partial Friend Class FTrueData
             Exit Sub
         End If
         myCurrentIndex = DataGridView1.CurrentRow.Index
-        DataGridView1.Rows.RemoveAt(myCurrentIndex)
+        ' Mono's Rows.RemoveAt drops only the grid's row of a bound grid and leaves the table row shown;
+        ' the binding manager removes the table row on both.
+        ' A cell left in edit would have Mono's grid drop the row below instead of this one.
+        DataGridView1.CancelEdit()
+        BindingContext(DataGridView1.DataSource).RemoveAt(myCurrentIndex)
 
     End Sub
 

@@ -120,6 +120,29 @@ Public Class LogsTests
         Assert.Contains(shown(2), exported)
         Assert.DoesNotContain(shown(1), exported)
         Assert.Equal("", Sql("SELECT * FROM " & table))
+        Assert.EndsWith("を全て削除しました。", Ui.Boxes.Last())
+    End Sub
+
+    ' A cell clicked a second time is being edited: the row deleted then leaves the grid as it left the file.
+    <Theory>
+    <InlineData("mnuEventLog", "eventLog", "Account", True)>
+    <InlineData("mnuErrLog", "errorLog", "subject", True)>
+    <InlineData("mnuReceiveLog", "receiveLog", "HeaderSubject", False)>
+    Public Sub TheRowOfACellBeingEditedIsTheOneDeleted(ByVal menu As String, ByVal table As String, ByVal key As String, ByVal modal As Boolean)
+        App.NewUser()
+        Dim main = App.Start()
+        For i = 1 To 3
+            Seed(i)
+        Next
+        Dim shown As String = Nothing
+        Open(main, menu, modal, Sub(f)
+                                    Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                                    grid.CurrentCell = grid.Rows(1).Cells(key)
+                                    grid.BeginEdit(False)
+                                    Ui.Click(f, "mnuDelete")
+                                    shown = String.Join("|", grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(key).Value)).OrderBy(Function(x) x))
+                                End Sub, Sub(b) b.DialogResult = DialogResult.OK)
+        Assert.Equal(Sql("SELECT " & key & " FROM " & table & " ORDER BY 1"), shown)
     End Sub
 
     <Fact>

@@ -37,12 +37,17 @@ Public Class OutputDbTests
         Return OutDb.Query(Target, "SELECT group_concat(ID) FROM (SELECT ID FROM Orders ORDER BY ID)")
     End Function
 
-    ' Deletes the grid's current row, then all the form shows, each confirmed.
-    Private Sub DeleteOneThenAll(ByVal f As Form, ByVal one As String, ByVal gridRows As Integer, ByVal idsAfterOne As String)
-        Assert.Equal(gridRows, Ui.Ctl(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+    ' Deletes the grid's current row, its cell being edited (clicked a second time), then all the form shows, each confirmed;
+    ' the grid then shows the IDs left.
+    Private Sub DeleteOneThenAll(ByVal f As Form, ByVal one As String, ByVal gridRows As Integer, ByVal idsAfterOne As String, ByVal shownAfterOne As String)
+        Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+        Assert.Equal(gridRows, grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+        grid.BeginEdit(False)
         Ui.Click(f, one)
         Assert.Equal(idsAfterOne, Ids())
+        Assert.Equal(shownAfterOne, String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("ID").Value)))
         Ui.Click(f, "mnuAllDel")
+        Assert.Equal("全てのデータを削除しました。", Ui.Boxes.Last())
         Ui.Click(f, "mnuExit")
     End Sub
 
@@ -61,7 +66,7 @@ Public Class OutputDbTests
         Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
                                           Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
                                           grid.CurrentCell = grid.Rows(1).Cells(0)
-                                          DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5")
+                                          DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5", "1,3,4,5")
                                       End Sub))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("", Sub(m) Ui.Click(m, "LookDb"))
@@ -84,7 +89,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub DuplicateRowsOfTheFieldAreShownAndDeleted()
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5")))
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5", "3,4")))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Name", Sub(m) Ui.Click(m, "DupliRecord"))
         Assert.Equal("1,5", Ids())
@@ -92,7 +97,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub TrueRowsOfAYesNoFieldAreShownAndDeleted()
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5")))
+        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5", "3,5")))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Sent", Sub(m) Ui.Click(m, "TrueRecord"))
         Assert.Equal("2,4", Ids())
