@@ -579,9 +579,9 @@ Partial Friend Class FRegist
 
         OpenFileDialog_DB.Title = "データファイル選択"
         OpenFileDialog_DB.FileName = ""
-        ' dbFileType.Text must hold a number because it is compared numerically. Any other code
-        ' leaves dbType at 0 with no filter set, so the Access 2000-2003 extension check applies.
-        If dbFileType.Text = 0 Then
+        ' dbFileType.Text is read with Val, so an empty type counts as 0. Any other code leaves
+        ' dbType at 0 with no filter set, so the Access 2000-2003 extension check applies.
+        If Val(dbFileType.Text) = 0 Then
             OpenFileDialog_DB.Filter = "すべてのファイル (*.*)|*.*|Microsoft Access2000-2003 (*.md*)|*.md*"
             dbType = 0
         ElseIf dbFileType.Text = 1 Then

@@ -400,7 +400,7 @@ IM_OK:
                 strErr1 = RejectCount & "通処理対象外。" & strErr1
             End If
 
-            If OKCount > 0 Then
+            If OKCount > 0 Or ErrorCount > 0 Then
                 If ErrorCount = 0 Then
                     rtnInfo(tmpCount).Result = OKCount & "通正常処理。"
                 Else

@@ -52,6 +52,7 @@ Partial Module Module_Main
 
         getMail = 0
         StopFlag = 0
+        cancelFlag = 0
 
         ' Lets the form process pending messages before the table checks, which can take time.
         System.Windows.Forms.Application.DoEvents()
@@ -547,8 +548,9 @@ Partial Module Module_Main
                         End If
                         ' Messages are read in server order. The first one dated after dtDT2 ends
                         ' the whole loop, so later-numbered messages inside the range are not read
-                        ' in this run.
+                        ' in this run; it and the messages after it stay unread.
                         If DateTime.Compare(CDate(strHeaderDate), dtDT2) = 1 Then
+                            cancelFlag = 1
                             SendData("QUIT" & vbCrLf)
 
                             '+OK応答
@@ -904,8 +906,8 @@ Partial Module Module_Main
 
             ' UIDs are saved only when UIDL was used and no message was counted as body-less. A
             ' single tmpLog entry keeps the stored position unchanged, so the next run starts from
-            ' the same place. After a cancel or stop, lngMailNo - 1 is passed: stopping while on
-            ' message 7 passes 6.
+            ' the same place. After a cancel, a stop or the end of a date range, lngMailNo - 1 is
+            ' passed: stopping while on message 7 passes 6.
             If tmpLog = 0 AndAlso MsgReceiveFlag = 1 Then
                 If cancelFlag = 0 And StopFlag = 0 Then
                     UidlCopy(rid, 0)
@@ -1281,6 +1283,7 @@ Partial Module Module_Main
                             Continue For
                         End If
                         If DateTime.Compare(CDate(strHeaderDate), dtDT2) = 1 Then
+                            cancelFlag = 1
                             bytes = Encoding.UTF8.GetBytes("QUIT" & vbCrLf)
                             _sslstream.Write(bytes)
                             _sslstream.Flush()

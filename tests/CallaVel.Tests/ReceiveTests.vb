@@ -399,6 +399,10 @@ Namespace Receive
                        End Sub)
             Next
             Assert.Equal("注文2|注文2", Rows(Target, "SELECT Subject FROM T"))
+            ' The mail dated after the range stays unread for a normal receive.
+            Rows(RuleFile, "UPDATE ConnectRule SET Validity=1-Validity")
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("注文2|注文2|注文3", Rows(Target, "SELECT Subject FROM T"))
         End Sub
 
         <Fact>
@@ -446,6 +450,17 @@ Namespace Receive
             Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
             Assert.Equal("注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T ORDER BY Subject"))
             Assert.Equal({"1.eml", "2.eml"}, Directory.GetFiles(dir).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        End Sub
+
+        <Fact>
+        Public Sub EmlFilesThatAllFailAreCountedInTheLog()
+            Dim main = Setup(Orders)
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            File.WriteAllText(Path.Combine(dir, "1.eml"), Mail("注文1", "Qty: 三").Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir)
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("0通正常処理。1通エラー。,0,1", Rows(LogFile, "SELECT Result,rtnOK,rtnNG FROM eventLog WHERE ID=2"))
         End Sub
     End Class
 

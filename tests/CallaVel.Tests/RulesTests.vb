@@ -500,6 +500,21 @@ Public Class RulesTests
         Assert.Equal("smtppw", Plain(after("SMTPPasswd")))
     End Sub
 
+    <Fact>
+    Public Sub BrowsingForTheFileBeforeChoosingTheTypeKeepsTheEditorOpen()
+        Dim main = Setup()
+        Dim open = False
+        Later(Sub(f)
+                  Tap(f, "OpenFileDialog_DBOpenButtonButton")
+                  open = f.Visible
+                  Tap(f, "CancelButton_Renamed")
+              End Sub)
+        Ui.Answer(DialogResult.Cancel)
+        InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
+        Assert.EndsWith("データファイル選択", Ui.Boxes(2))
+        Assert.True(open)
+    End Sub
+
     <Theory>
     <InlineData(0, "noname", "「設定名」を入力してください。")>
     <InlineData(0, "taken", "同じ設定名がすでに使用されていますので変更してください。")>
