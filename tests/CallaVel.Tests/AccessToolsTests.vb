@@ -36,29 +36,29 @@ Public Class AccessToolsTests
     ' the boxes that steps open.
     Private Sub Edit(ByVal steps As Action(Of Form))
         Ui.OnModalFirst(OutDb.Choose(Target))
-        Ui.OnModalFirst(Sub(f) OutDb.Later(f, Sub()
-                                               Ui.Click(f, "OpenFileDialog_OpenButton")
-                                               steps(f)
-                                               Ui.Click(f, "Command_Ok")
-                                           End Sub))
-        OutDb.Menu(main, "mnuAccdbSet")
+        Ui.OnModalFirst(Sub(f)
+                         Ui.Click(f, "OpenFileDialog_OpenButton")
+                         steps(f)
+                         Ui.Click(f, "Command_Ok")
+                     End Sub)
+        Ui.Run(Sub() Ui.Click(main, "mnuAccdbSet"))
     End Sub
 
     <Fact>
     Public Sub NewFileIsMadeWithItsFirstTableAndOpenedForSettings()
         Dim opened = ""
         File.Delete(Target)
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
-                                          Ui.Click(f, "SaveFileDialog_OpenButton")
-                                          Ui.Ctl(Of TextBox)(f, "AccessTableName").Text = "Orders"
-                                          Ui.Click(f, "MakeAccessFile")
-                                      End Sub))
+        Ui.OnModal(Sub(f)
+                    Ui.Click(f, "SaveFileDialog_OpenButton")
+                    Ui.Ctl(Of TextBox)(f, "AccessTableName").Text = "Orders"
+                    Ui.Click(f, "MakeAccessFile")
+                End Sub)
         Ui.OnModal(OutDb.Choose(Target))
         Ui.OnModal(Sub(f)
                        opened = Ui.Ctl(Of TextBox)(f, "AccessFile").Text & "|" & Ui.Ctl(Of ComboBox)(f, "AccessTable").Text
                        Ui.Click(f, "Command_Ok")
                    End Sub)
-        OutDb.Menu(main, "mnuAccdbFile")
+        Ui.Run(Sub() Ui.Click(main, "mnuAccdbFile"))
         Assert.Equal(Target & "|Orders", opened)
         Assert.Equal({"Orders"}, Names(Nothing))
     End Sub
@@ -112,16 +112,16 @@ Public Class AccessToolsTests
 
     <Fact>
     Public Sub AddingAFieldRefusesNoFileNoTableAndNoName()
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
-                                          Ui.Click(f, "addField")
-                                          Ui.Ctl(Of TextBox)(f, "AccessFile").Text = Target
-                                          Ui.Click(f, "addField")
-                                          Ui.Ctl(Of ComboBox)(f, "AccessTable").Text = "A"
-                                          Ui.Click(f, "addField")
-                                          Ui.Click(f, "Command_Ok")
-                                      End Sub))
+        Ui.OnModal(Sub(f)
+                    Ui.Click(f, "addField")
+                    Ui.Ctl(Of TextBox)(f, "AccessFile").Text = Target
+                    Ui.Click(f, "addField")
+                    Ui.Ctl(Of ComboBox)(f, "AccessTable").Text = "A"
+                    Ui.Click(f, "addField")
+                    Ui.Click(f, "Command_Ok")
+                End Sub)
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
-        OutDb.Menu(main, "mnuAccdbSet")
+        Ui.Run(Sub() Ui.Click(main, "mnuAccdbSet"))
         Assert.Equal({"ファイル名を指定してください。", "テーブル名が指定されていません", "追加するフィールド名が指定されていません"}, Ui.Boxes.Skip(1))
     End Sub
 
@@ -130,18 +130,18 @@ Public Class AccessToolsTests
         Dim eml = Path.Combine(Path.GetTempPath(), "outdb-sample.eml")
         File.WriteAllText(eml, String.Join(vbCrLf, "From: a@example.com", "Subject: order", "Content-Type: text/plain; charset=us-ascii", "",
                                            "Name: Taro", "E-Mail: taro@example.com", "no label here", ""))
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
-                                          Ui.Click(f, "OpenFileDialog_OpenButton")
-                                          Ui.Ctl(Of ComboBox)(f, "TargetTable").SelectedItem = "A"
-                                          Ui.Click(f, "OpenFileDialog2_OpenButton")
-                                          Ui.Ctl(Of ComboBox)(f, "SplitMark").SelectedIndex = 0
-                                          Ui.Click(f, "addField")
-                                          Ui.Click(f, "Command_Ok")
-                                      End Sub))
+        Ui.OnModal(Sub(f)
+                    Ui.Click(f, "OpenFileDialog_OpenButton")
+                    Ui.Ctl(Of ComboBox)(f, "TargetTable").SelectedItem = "A"
+                    Ui.Click(f, "OpenFileDialog2_OpenButton")
+                    Ui.Ctl(Of ComboBox)(f, "SplitMark").SelectedIndex = 0
+                    Ui.Click(f, "addField")
+                    Ui.Click(f, "Command_Ok")
+                End Sub)
         Ui.OnModal(OutDb.Choose(Target))
         Ui.OnModal(OutDb.Choose(eml))
         Ui.Answer(DialogResult.OK)
-        OutDb.Menu(main, "mnuAddField")
+        Ui.Run(Sub() Ui.Click(main, "mnuAddField"))
         Assert.Equal("データベースにフィールドを追加しました。", Ui.Boxes.Last())
         Assert.Equal({"x|202|10", "Name|202|255", "E_Mail|202|255"}, Schema("A").Rows.Cast(Of DataRow).Select(Function(r) r("ColumnName") & "|" & r("ProviderType") & "|" & r("ColumnSize")))
     End Sub

@@ -45,11 +45,6 @@ Public Class LicenceTests
         End If
     End Sub
 
-    ''' <summary>Runs a dialog's clicks after the box handler returns, so the boxes they open are answered too.</summary>
-    Private Shared Sub Later(ByVal f As Form, ByVal clicks As MethodInvoker)
-        f.BeginInvoke(clicks)
-    End Sub
-
     Private Shared Function Locked(ByVal main As CallaVel.F_Calvibex) As Boolean
         Dim result As Boolean
         Ui.Run(Sub() result = Not (main.mnuFile.Enabled Or main.mnuConnect.Enabled Or main.mnuEstablish.Enabled Or main.mnuHosyu.Enabled Or main.ToolStrip1.Enabled))
@@ -195,13 +190,13 @@ Public Class LicenceTests
         Prepare()
         Dim main = App.Start()
         Dim open As Boolean
-        Ui.OnModal(Sub(f) Later(f, Sub()
-                                       Ui.Ctl(Of TextBox)(f, "RegistrationName").Text = name
-                                       Ui.Ctl(Of TextBox)(f, "RegistrationCode").Text = code
-                                       Ui.Click(f, "OkButton")
-                                       open = f.Visible
-                                       Ui.Click(f, "CancelButton_Renamed")
-                                   End Sub))
+        Ui.OnModal(Sub(f)
+                       Ui.Ctl(Of TextBox)(f, "RegistrationName").Text = name
+                       Ui.Ctl(Of TextBox)(f, "RegistrationCode").Text = code
+                       Ui.Click(f, "OkButton")
+                       open = f.Visible
+                       Ui.Click(f, "CancelButton_Renamed")
+                   End Sub)
         Ui.Answer(DialogResult.OK)
         Ui.Run(Sub() Ui.Click(main, "mnuRegUser"))
         Assert.Equal(message, Ui.Boxes(1))
@@ -217,14 +212,14 @@ Public Class LicenceTests
         Prepare(user:="山田太郎")
         Dim main = App.Start()
         Dim open As Boolean
-        Ui.OnModal(Sub(f) Later(f, Sub()
-                                       Ui.Ctl(Of TextBox)(f, "KeyNum" & first).Text = "AAAAA"
-                                       Ui.Ctl(Of TextBox)(f, "KeyNum" & first + 1).Text = "BBBBB"
-                                       Ui.Ctl(Of TextBox)(f, "KeyNum" & first + 2).Text = "CCCCCCCC"
-                                       Ui.Click(f, "OkButton")
-                                       open = f.Visible
-                                       Ui.Click(f, "CancelButton_Renamed")
-                                   End Sub))
+        Ui.OnModal(Sub(f)
+                       Ui.Ctl(Of TextBox)(f, "KeyNum" & first).Text = "AAAAA"
+                       Ui.Ctl(Of TextBox)(f, "KeyNum" & first + 1).Text = "BBBBB"
+                       Ui.Ctl(Of TextBox)(f, "KeyNum" & first + 2).Text = "CCCCCCCC"
+                       Ui.Click(f, "OkButton")
+                       open = f.Visible
+                       Ui.Click(f, "CancelButton_Renamed")
+                   End Sub)
         Ui.Answer(DialogResult.OK)
         Ui.Run(Sub() Ui.Click(main, menu))
         Assert.StartsWith(message, Ui.Boxes(1))

@@ -20,17 +20,17 @@ Public Class OutputDbTests
     ' Opens the menu from the main form, chooses the rule, its table and the field as a user does, runs act on it and
     ' closes it; the handlers queued before answer what act opens.
     Private Sub Open(ByVal field As String, ByVal act As Action(Of Form))
-        Ui.OnModalFirst(Sub(m) OutDb.Later(m, Sub()
-                                                Ui.Ctl(Of ComboBox)(m, "TargetSetting").SelectedItem = "out"
-                                                Ui.Ctl(Of ComboBox)(m, "TargetTable").SelectedIndex = 0
-                                                Dim fields = Ui.Ctl(Of ComboBox)(m, "TargetField")
-                                                fields.DroppedDown = True
-                                                fields.DroppedDown = False
-                                                fields.SelectedItem = field
-                                                act(m)
-                                                Ui.Click(m, "Cancel")
-                                            End Sub))
-        OutDb.Menu(main, "mnuLookdb")
+        Ui.OnModalFirst(Sub(m)
+                          Ui.Ctl(Of ComboBox)(m, "TargetSetting").SelectedItem = "out"
+                          Ui.Ctl(Of ComboBox)(m, "TargetTable").SelectedIndex = 0
+                          Dim fields = Ui.Ctl(Of ComboBox)(m, "TargetField")
+                          fields.DroppedDown = True
+                          fields.DroppedDown = False
+                          fields.SelectedItem = field
+                          act(m)
+                          Ui.Click(m, "Cancel")
+                      End Sub)
+        Ui.Run(Sub() Ui.Click(main, "mnuLookdb"))
     End Sub
 
     Private Function Ids() As String
@@ -63,11 +63,11 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub AllRowsAreShownAndTheSelectedRowThenAllRowsAreDeleted()
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
-                                          Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
-                                          grid.CurrentCell = grid.Rows(1).Cells(0)
-                                          DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5", "1,3,4,5")
-                                      End Sub))
+        Ui.OnModal(Sub(f)
+                    Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                    grid.CurrentCell = grid.Rows(1).Cells(0)
+                    DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5", "1,3,4,5")
+                End Sub)
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("", Sub(m) Ui.Click(m, "LookDb"))
         Assert.Equal("", Ids())
@@ -76,10 +76,10 @@ Public Class OutputDbTests
     <Fact>
     Public Sub AllRowsAreShownAgainWhenOpenedASecondTime()
         For i = 1 To 2
-            Ui.OnModal(Sub(f) OutDb.Later(f, Sub()
-                                              Assert.Equal(5, Ui.Ctl(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
-                                              Ui.Click(f, "mnuExit")
-                                          End Sub))
+            Ui.OnModal(Sub(f)
+                        Assert.Equal(5, Ui.Ctl(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                        Ui.Click(f, "mnuExit")
+                    End Sub)
         Next
         Open("", Sub(m)
                      Ui.Click(m, "LookDb")
@@ -89,7 +89,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub DuplicateRowsOfTheFieldAreShownAndDeleted()
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5", "3,4")))
+        Ui.OnModal(Sub(f) DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5", "3,4"))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Name", Sub(m) Ui.Click(m, "DupliRecord"))
         Assert.Equal("1,5", Ids())
@@ -97,7 +97,7 @@ Public Class OutputDbTests
 
     <Fact>
     Public Sub TrueRowsOfAYesNoFieldAreShownAndDeleted()
-        Ui.OnModal(Sub(f) OutDb.Later(f, Sub() DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5", "3,5")))
+        Ui.OnModal(Sub(f) DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5", "3,5"))
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Sent", Sub(m) Ui.Click(m, "TrueRecord"))
         Assert.Equal("2,4", Ids())
@@ -130,31 +130,6 @@ End Class
 
 ' The target files as SQLite sees them (the Access stand-in's storage), and the file dialogs answered as a user does.
 Friend Module OutDb
-    Private failure As Exception
-
-    ' Mono fires no timer tick while a tick runs, so a box opened inside a queued handler would never be answered: the
-    ' handler leaves its steps to the form's own message loop. A failing step closes the form; Menu rethrows it.
-    Public Sub Later(ByVal f As Form, ByVal steps As Action)
-        f.BeginInvoke(Sub()
-                          Try
-                              steps()
-                          Catch ex As Exception
-                              If failure Is Nothing Then failure = ex
-                              f.Close()
-                          End Try
-                      End Sub)
-    End Sub
-
-    ' Clicks a menu item of the main form as the user does.
-    Public Sub Menu(ByVal main As Form, ByVal item As String)
-        failure = Nothing
-        Try
-            Ui.Run(Sub() Ui.Click(main, item))
-        Finally
-            If failure IsNot Nothing Then Throw failure
-        End Try
-    End Sub
-
     Public Sub Sql(ByVal file As String, ByVal ParamArray texts As String())
         Using cn As New SqliteConnection("Data Source=" & file)
             cn.Open()

@@ -7,8 +7,6 @@ Imports Mono.Data.Sqlite
 Public Class RulesTests
     Implements IDisposable
     Private Shared Dir, Target, Eml As String
-    Private Shared failure As Exception
-    Private Shared ReadOnly Answering As HashSet(Of Form) = CType(GetType(Ui).GetField("answering", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), HashSet(Of Form))
 
     ''' <summary>
     ''' A new user with the main window open, an Access target (Orders, Items) and an empty .eml folder, in a new
@@ -49,46 +47,13 @@ Public Class RulesTests
         Return Sql(Path.Combine(App.UserData, "bppRule.nbs"), "SELECT * FROM ConnectRule ORDER BY ID")
     End Function
 
-    ''' <summary>
-    ''' Queues a handler for the next modal form that runs from the message loop: Ui's timer does not tick
-    ''' again while one of its handlers runs (Mono), so a handler that opens another modal form must not run
-    ''' inside it; while it runs, Ui does not meet its form again. On a failure every modal form is cancelled
-    ''' and Go throws it.
-    ''' </summary>
-    Private Shared Sub Later(ByVal handler As Action(Of Form), Optional ByVal first As Boolean = False)
-        Dim h As Action(Of Form) = Sub(f) f.BeginInvoke(New Action(
-            Sub()
-                Answering.Add(f)
-                Try
-                    handler(f)
-                Catch ex As Exception
-                    If failure Is Nothing Then failure = ex
-                    For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                        m.DialogResult = DialogResult.Cancel
-                    Next
-                Finally
-                    Answering.Remove(f)
-                End Try
-            End Sub))
-        If first Then Ui.OnModalFirst(h) Else Ui.OnModal(h)
-    End Sub
-
-    Private Shared Sub Go(ByVal action As Action)
-        failure = Nothing
-        Try
-            Ui.Run(action)
-        Finally
-            If failure IsNot Nothing Then Throw New Exception("handler failed; boxes: " & String.Join(" | ", Ui.Boxes), failure)
-        End Try
-    End Sub
-
     ''' <summary>Opens 設定 > 受信メール設定 (or its toolbar button), before the boxes queued already, runs the handler on the list and closes it.</summary>
     Private Shared Sub InList(ByVal main As Form, ByVal handler As Action(Of Form), Optional ByVal opener As String = "mnuServer")
-        Later(Sub(cl)
-                    handler(cl)
-                    Ui.Click(cl, "CloseButton")
-                End Sub, True)
-        Go(Sub() Ui.Click(main, opener))
+        Ui.OnModalFirst(Sub(cl)
+                              handler(cl)
+                              Ui.Click(cl, "CloseButton")
+                          End Sub)
+        Ui.Run(Sub() Ui.Click(main, opener))
     End Sub
 
     ''' <summary>Selects the list rows with these setting names.</summary>
@@ -151,11 +116,11 @@ Public Class RulesTests
 
     ''' <summary>Adds a rule through 新規設定: TypeRule, then what more is given (answering its file dialogs with picks), then OK.</summary>
     Private Shared Sub AddRule(ByVal main As Form, ByVal name As String, Optional ByVal more As Action(Of Form) = Nothing, Optional ByVal picks As String() = Nothing)
-        Later(Sub(f)
-                    TypeRule(f, name)
-                    If more IsNot Nothing Then more(f)
-                    Ui.Click(f, "Ok_Button")
-                End Sub)
+        Ui.OnModal(Sub(f)
+                         TypeRule(f, name)
+                         If more IsNot Nothing Then more(f)
+                         Ui.Click(f, "Ok_Button")
+                     End Sub)
         For Each p In If(picks, {})
             Pick(p)
         Next
@@ -188,38 +153,38 @@ Public Class RulesTests
     Public Sub NewRuleTypedOnEveryTabIsSavedWithEncryptedPasswordsAndListed()
         Dim main = Setup()
         Dim listed As String() = Nothing
-        Later(Sub(f)
-                  Assert.Equal(0, intFRegistOpenMode)
-                  Assert.Equal("", TargetSetting)
-                  Ui.Ctl(Of TextBox)(f, "SettingName").Text = "受注POP"
-                  Ui.Ctl(Of TextBox)(f, "subject").Text = "Order"
-                  Ui.Ctl(Of TextBox)(f, "POP3Server").Text = "127.0.0.1"
-                  Ui.Ctl(Of TextBox)(f, "POP3Account").Text = "alice"
-                  Ui.Ctl(Of TextBox)(f, "POP3PassWord").Text = "secret"
-                  Ui.Ctl(Of CheckBox)(f, "Validity").Checked = True
-                  Drop(f, "DatabaseType", "Access2007-2016(*.accd*)")
-                  Tap(f, "OpenFileDialog_DBOpenButtonButton")
-                  Assert.Equal(Target, Ui.Ctl(Of RichTextBox)(f, "defFileName").Text)
-                  Ui.Ctl(Of TextBox)(f, "dbPasswd").Text = "dbpw"
-                  Assert.Equal({"Items", "Orders"}, Drop(f, "defTableName", "Orders").OrderBy(Function(x) x))
-                  Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
-                  Ui.Ctl(Of RichTextBox)(f, "ExcelFileName").Text = Path.Combine(Dir, "main.csv")
-                  Ui.Ctl(Of CheckBox)(f, "subTableFlag").Checked = True
-                  Drop(f, "subTableName", "Items")
-                  Assert.Equal({"ID", "Name", "Qty", "Comment"}, Drop(f, "subLinkName", "ID"))
-                  Assert.Equal({"ID", "OrderID", "Item"}, Drop(f, "mainLinkName", "OrderID"))
-                  Ui.Ctl(Of RichTextBox)(f, "subExcelFileName").Text = Path.Combine(Dir, "sub.csv")
-                  Tap(f, "OpenFolderDialog_DBOpenButtonButton")
-                  Assert.Equal({"Name", "Comment"}, Drop(f, "AttachSaveField1", "Comment"))
-                  Ui.Ctl(Of CheckBox)(f, "SendErrorMail").Checked = True
-                  Ui.Ctl(Of TextBox)(f, "FromAddress").Text = "calla@example.com"
-                  Ui.Ctl(Of TextBox)(f, "ToAddress").Text = "admin@example.com"
-                  Ui.Ctl(Of TextBox)(f, "SMTPServer").Text = "127.0.0.1"
-                  Ui.Ctl(Of CheckBox)(f, "SMTPAuth").Checked = True
-                  Ui.Ctl(Of TextBox)(f, "SMTPAccount").Text = "calla"
-                  Ui.Ctl(Of TextBox)(f, "SMTPPasswd").Text = "smtppw"
-                  Ui.Click(f, "Ok_Button")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       Assert.Equal(0, intFRegistOpenMode)
+                       Assert.Equal("", TargetSetting)
+                       Ui.Ctl(Of TextBox)(f, "SettingName").Text = "受注POP"
+                       Ui.Ctl(Of TextBox)(f, "subject").Text = "Order"
+                       Ui.Ctl(Of TextBox)(f, "POP3Server").Text = "127.0.0.1"
+                       Ui.Ctl(Of TextBox)(f, "POP3Account").Text = "alice"
+                       Ui.Ctl(Of TextBox)(f, "POP3PassWord").Text = "secret"
+                       Ui.Ctl(Of CheckBox)(f, "Validity").Checked = True
+                       Drop(f, "DatabaseType", "Access2007-2016(*.accd*)")
+                       Tap(f, "OpenFileDialog_DBOpenButtonButton")
+                       Assert.Equal(Target, Ui.Ctl(Of RichTextBox)(f, "defFileName").Text)
+                       Ui.Ctl(Of TextBox)(f, "dbPasswd").Text = "dbpw"
+                       Assert.Equal({"Items", "Orders"}, Drop(f, "defTableName", "Orders").OrderBy(Function(x) x))
+                       Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
+                       Ui.Ctl(Of RichTextBox)(f, "ExcelFileName").Text = Path.Combine(Dir, "main.csv")
+                       Ui.Ctl(Of CheckBox)(f, "subTableFlag").Checked = True
+                       Drop(f, "subTableName", "Items")
+                       Assert.Equal({"ID", "Name", "Qty", "Comment"}, Drop(f, "subLinkName", "ID"))
+                       Assert.Equal({"ID", "OrderID", "Item"}, Drop(f, "mainLinkName", "OrderID"))
+                       Ui.Ctl(Of RichTextBox)(f, "subExcelFileName").Text = Path.Combine(Dir, "sub.csv")
+                       Tap(f, "OpenFolderDialog_DBOpenButtonButton")
+                       Assert.Equal({"Name", "Comment"}, Drop(f, "AttachSaveField1", "Comment"))
+                       Ui.Ctl(Of CheckBox)(f, "SendErrorMail").Checked = True
+                       Ui.Ctl(Of TextBox)(f, "FromAddress").Text = "calla@example.com"
+                       Ui.Ctl(Of TextBox)(f, "ToAddress").Text = "admin@example.com"
+                       Ui.Ctl(Of TextBox)(f, "SMTPServer").Text = "127.0.0.1"
+                       Ui.Ctl(Of CheckBox)(f, "SMTPAuth").Checked = True
+                       Ui.Ctl(Of TextBox)(f, "SMTPAccount").Text = "calla"
+                       Ui.Ctl(Of TextBox)(f, "SMTPPasswd").Text = "smtppw"
+                       Ui.Click(f, "Ok_Button")
+                   End Sub)
         Pick(Target)
         Pick(Dir)
         InList(main, Sub(cl)
@@ -245,7 +210,7 @@ Public Class RulesTests
         File.WriteAllText(Path.Combine(folder, "1.eml"), "From: a@example.com" & vbCrLf & "Subject: Order" & vbCrLf & "Message-ID: <1@example.com>" & vbCrLf & "Content-Type: text/plain; charset=utf-8" & vbCrLf & vbCrLf & "Name: 山田" & vbCrLf & "Qty: 3" & vbCrLf)
         AddRule(main, "受注", Sub(f) Tap(f, "Refer_Button"), {folder})
         Assert.Equal(folder, Saved().Single()("ConvertFolder"))
-        Go(Sub() Ui.Click(main, "mnuMailGet"))
+        Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
         Dim o = Sql(Target, "SELECT * FROM Orders").Single()
         Assert.Equal("山田", o("Name"))
         Assert.Equal(3L, o("Qty"))
@@ -259,17 +224,17 @@ Public Class RulesTests
                                 Ui.Ctl(Of CheckBox)(f, "SMTPAuth").Checked = True
                                 Ui.Ctl(Of TextBox)(f, "SMTPPasswd").Text = "smtppw"
                             End Sub)
-        Later(Sub(f)
-                  Assert.Equal({"1", "受注"}, {intFRegistOpenMode.ToString(), TargetSetting})
-                  Assert.Equal({"受注", "Order", Eml, Target, "Orders", ": (半角ｺﾛﾝ)", "smtppw"}, {"SettingName", "subject", "FileFolder", "defFileName", "defTableName", "MarkList", "SMTPPasswd"}.Select(Function(n) Ui.Ctl(Of Control)(f, n).Text))
-                  Ui.Ctl(Of TextBox)(f, "SettingName").Text = "受注2"
-                  Ui.Ctl(Of TextBox)(f, "subject").Text = "Order2"
-                  Ui.Click(f, "Ok_Button")
-              End Sub)
-        Later(Sub(f)
-                  Assert.Equal("Order2", Ui.Ctl(Of TextBox)(f, "subject").Text)
-                  Ui.Click(f, "CancelButton_Renamed")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       Assert.Equal({"1", "受注"}, {intFRegistOpenMode.ToString(), TargetSetting})
+                       Assert.Equal({"受注", "Order", Eml, Target, "Orders", ": (半角ｺﾛﾝ)", "smtppw"}, {"SettingName", "subject", "FileFolder", "defFileName", "defTableName", "MarkList", "SMTPPasswd"}.Select(Function(n) Ui.Ctl(Of Control)(f, n).Text))
+                       Ui.Ctl(Of TextBox)(f, "SettingName").Text = "受注2"
+                       Ui.Ctl(Of TextBox)(f, "subject").Text = "Order2"
+                       Ui.Click(f, "Ok_Button")
+                   End Sub)
+        Ui.OnModal(Sub(f)
+                       Assert.Equal("Order2", Ui.Ctl(Of TextBox)(f, "subject").Text)
+                       Ui.Click(f, "CancelButton_Renamed")
+                   End Sub)
         InList(main, Sub(cl)
                          Choose(cl, "受注")
                          Ui.Click(cl, "ChangeRuleButton")
@@ -284,11 +249,11 @@ Public Class RulesTests
     Public Sub CopySavesASecondRuleNamedのコピー()
         Dim main = Setup()
         AddRule(main, "受注")
-        Later(Sub(f)
-                  Assert.Equal(2, intFRegistOpenMode)
-                  Assert.Equal("受注のコピー", Ui.Ctl(Of TextBox)(f, "SettingName").Text)
-                  Ui.Click(f, "Ok_Button")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       Assert.Equal(2, intFRegistOpenMode)
+                       Assert.Equal("受注のコピー", Ui.Ctl(Of TextBox)(f, "SettingName").Text)
+                       Ui.Click(f, "Ok_Button")
+                   End Sub)
         Dim listed As String() = Nothing
         InList(main, Sub(cl)
                          Choose(cl, "受注")
@@ -375,15 +340,15 @@ Public Class RulesTests
     <Theory, MemberData(NameOf(Logins))>
     Public Sub TestButtonLogsInToThePop3Server(ByVal password As String, ByVal apop As Boolean, ByVal ssl As Boolean, ByVal box As String)
         Dim main = Setup()
-        Later(Sub(f)
-                  ' APOP and SSL each set the port, so the user types the port after APOP.
-                  Ui.Ctl(Of CheckBox)(f, "ApopCheck").Checked = apop
-                  TypePop3(f, password)
-                  Ui.Ctl(Of TextBox)(f, "POP3Server").Text = "localhost"
-                  Ui.Ctl(Of CheckBox)(f, "SSLCheck").Checked = ssl
-                  Tap(f, "TestButton")
-                  Tap(f, "CancelButton_Renamed")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       ' APOP and SSL each set the port, so the user types the port after APOP.
+                       Ui.Ctl(Of CheckBox)(f, "ApopCheck").Checked = apop
+                       TypePop3(f, password)
+                       Ui.Ctl(Of TextBox)(f, "POP3Server").Text = "localhost"
+                       Ui.Ctl(Of CheckBox)(f, "SSLCheck").Checked = ssl
+                       Tap(f, "TestButton")
+                       Tap(f, "CancelButton_Renamed")
+                   End Sub)
         Ui.Answer(DialogResult.OK)
         InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
         Assert.Equal(box, Ui.Boxes(2))
@@ -393,15 +358,15 @@ Public Class RulesTests
     Public Sub TestMailButtonSendsTheErrorNotificationBySmtp()
         Dim main = Setup()
         Using smtp = netDumbster.smtp.SimpleSmtpServer.Start()
-            Later(Sub(f)
-                      Ui.Ctl(Of CheckBox)(f, "SendErrorMail").Checked = True
-                      Ui.Ctl(Of TextBox)(f, "FromAddress").Text = "calla@example.com"
-                      Ui.Ctl(Of TextBox)(f, "ToAddress").Text = "admin@example.com"
-                      Ui.Ctl(Of TextBox)(f, "SMTPServer").Text = "127.0.0.1"
-                      Ui.Ctl(Of TextBox)(f, "SMTPPort").Text = smtp.Configuration.Port.ToString()
-                      Tap(f, "SendTest_Button")
-                      Tap(f, "CancelButton_Renamed")
-                  End Sub)
+            Ui.OnModal(Sub(f)
+                           Ui.Ctl(Of CheckBox)(f, "SendErrorMail").Checked = True
+                           Ui.Ctl(Of TextBox)(f, "FromAddress").Text = "calla@example.com"
+                           Ui.Ctl(Of TextBox)(f, "ToAddress").Text = "admin@example.com"
+                           Ui.Ctl(Of TextBox)(f, "SMTPServer").Text = "127.0.0.1"
+                           Ui.Ctl(Of TextBox)(f, "SMTPPort").Text = smtp.Configuration.Port.ToString()
+                           Tap(f, "SendTest_Button")
+                           Tap(f, "CancelButton_Renamed")
+                       End Sub)
             Ui.Answer(DialogResult.OK)
             InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
             Assert.Equal("テストメールを送信しました。", Ui.Boxes(2))
@@ -415,14 +380,14 @@ Public Class RulesTests
     Public Sub TheFourConfirmationBoxesSetTheirCheckBoxes()
         Dim main = Setup()
         Dim states As String() = Nothing
-        Later(Sub(f)
-                  For Each n In {"MailDelete", "NewMsgOnly", "ContentTypeCheck", "HeaderPickOut", "NewMsgOnly"}
-                      Press(f, n)
-                  Next
-                  states = {"MailDelete", "NewMsgOnly", "ContentTypeCheck", "HeaderPickOut"}.Select(Function(n) Ui.Ctl(Of CheckBox)(f, n).Checked.ToString()).ToArray()
-                  Assert.True(Ui.Ctl(Of ComboBox)(f, "Charset").Enabled)
-                  Tap(f, "CancelButton_Renamed")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       For Each n In {"MailDelete", "NewMsgOnly", "ContentTypeCheck", "HeaderPickOut", "NewMsgOnly"}
+                           Press(f, n)
+                       Next
+                       states = {"MailDelete", "NewMsgOnly", "ContentTypeCheck", "HeaderPickOut"}.Select(Function(n) Ui.Ctl(Of CheckBox)(f, n).Checked.ToString()).ToArray()
+                       Assert.True(Ui.Ctl(Of ComboBox)(f, "Charset").Enabled)
+                       Tap(f, "CancelButton_Renamed")
+                   End Sub)
         Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.Cancel)
         InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
         Assert.StartsWith("削除設定にチェックすると", Ui.Boxes(2))
@@ -439,29 +404,29 @@ Public Class RulesTests
         Dim def = Path.Combine(Dir, "定義.csv"), sample = Path.Combine(Dir, "sample.txt")
         File.WriteAllText(sample, "氏名：山田" & vbCrLf)
         Dim columns As String() = Nothing, shown = ""
-        Later(Sub(f)
-                  TypeRule(f, "受注")
-                  Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
-                  Tap(f, "OpenFileDialog_CsvOpenButtonButton")
-                  Tap(f, "subCsvEdit")
-                  Tap(f, "subCsvEdit")
-                  Ui.Click(f, "Ok_Button")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       TypeRule(f, "受注")
+                       Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
+                       Tap(f, "OpenFileDialog_CsvOpenButtonButton")
+                       Tap(f, "subCsvEdit")
+                       Tap(f, "subCsvEdit")
+                       Ui.Click(f, "Ok_Button")
+                   End Sub)
         Pick(def)
-        Later(Sub(g)
-                  columns = Ui.Ctl(Of ListView)(g, "ListView1").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
-                  Ui.Click(g, "Read_Button")
-                  shown = Ui.Ctl(Of RichTextBox)(g, "RichTextBox1").Text
-                  Dim grid = Ui.Ctl(Of DataGridView)(g, "DataGridView1")
-                  grid.Rows.Add("氏名：", "Name")
-                  Ui.Click(g, "CLOSE_Button")
-              End Sub)
+        Ui.OnModal(Sub(g)
+                       columns = Ui.Ctl(Of ListView)(g, "ListView1").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+                       Ui.Click(g, "Read_Button")
+                       shown = Ui.Ctl(Of RichTextBox)(g, "RichTextBox1").Text
+                       Dim grid = Ui.Ctl(Of DataGridView)(g, "DataGridView1")
+                       grid.Rows.Add("氏名：", "Name")
+                       Ui.Click(g, "CLOSE_Button")
+                   End Sub)
         Pick(sample)
         Ui.Answer(DialogResult.OK)
-        Later(Sub(g)
-                  Ui.Ctl(Of DataGridView)(g, "DataGridView1").Rows.Add("数量：", "Qty")
-                  Ui.Click(g, "mnuExit")
-              End Sub)
+        Ui.OnModal(Sub(g)
+                       Ui.Ctl(Of DataGridView)(g, "DataGridView1").Rows.Add("数量：", "Qty")
+                       Ui.Click(g, "mnuExit")
+                   End Sub)
         Ui.Answer(DialogResult.OK)
         InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
         Assert.Equal({"ID", "Name", "Qty", "Comment"}, columns)
@@ -484,14 +449,14 @@ Public Class RulesTests
         Dim csv = Path.Combine(Dir, "bpp_rule.csv"), before = Saved().Single()
         Pick(csv)
         Ui.Answer(DialogResult.OK)
-        Go(Sub() Ui.Click(main, "mnuRuleExport"))
+        Ui.Run(Sub() Ui.Click(main, "mnuRuleExport"))
         Assert.Equal("受信メール設定のエクスポートが終了しました。", Ui.Boxes(1))
         Assert.StartsWith("""ID"",""SettingName""", File.ReadLines(csv, Text.Encoding.GetEncoding(932)).First())
         Sql(Path.Combine(App.UserData, "bppRule.nbs"), "DELETE FROM ConnectRule")
         For i = 1 To 2
             Pick(csv)
             Ui.Answer(DialogResult.OK)
-            Go(Sub() Ui.Click(main, "mnuRuleImport"))
+            Ui.Run(Sub() Ui.Click(main, "mnuRuleImport"))
             Assert.Equal("受信メール設定のインポートが終了しました。", Ui.Boxes(1))
         Next
         Dim after = Saved().Single()
@@ -504,11 +469,11 @@ Public Class RulesTests
     Public Sub BrowsingForTheFileBeforeChoosingTheTypeKeepsTheEditorOpen()
         Dim main = Setup()
         Dim open = False
-        Later(Sub(f)
-                  Tap(f, "OpenFileDialog_DBOpenButtonButton")
-                  open = f.Visible
-                  Tap(f, "CancelButton_Renamed")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       Tap(f, "OpenFileDialog_DBOpenButtonButton")
+                       open = f.Visible
+                       Tap(f, "CancelButton_Renamed")
+                   End Sub)
         Ui.Answer(DialogResult.Cancel)
         InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
         Assert.EndsWith("データファイル選択", Ui.Boxes(2))
@@ -527,18 +492,18 @@ Public Class RulesTests
         Dim main = Setup()
         AddRule(main, "A")
         AddRule(main, "Aのコピー")
-        Later(Sub(f)
-                  If mode = 0 Then TypeRule(f, "B")
-                  Select Case mistake
-                      Case "noname" : Ui.Ctl(Of TextBox)(f, "SettingName").Text = ""
-                      Case "taken" : Ui.Ctl(Of TextBox)(f, "SettingName").Text = "A"
-                      Case "notable" : Ui.Ctl(Of ComboBox)(f, "defTableName").SelectedIndex = -1
-                      Case "nofield" : Ui.Ctl(Of RadioButton)(f, "RcvMode3").Checked = True
-                      Case "nodef" : Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
-                  End Select
-                  Ui.Click(f, "Ok_Button")
-                  Tap(f, "CancelButton_Renamed")
-              End Sub)
+        Ui.OnModal(Sub(f)
+                       If mode = 0 Then TypeRule(f, "B")
+                       Select Case mistake
+                           Case "noname" : Ui.Ctl(Of TextBox)(f, "SettingName").Text = ""
+                           Case "taken" : Ui.Ctl(Of TextBox)(f, "SettingName").Text = "A"
+                           Case "notable" : Ui.Ctl(Of ComboBox)(f, "defTableName").SelectedIndex = -1
+                           Case "nofield" : Ui.Ctl(Of RadioButton)(f, "RcvMode3").Checked = True
+                           Case "nodef" : Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
+                       End Select
+                       Ui.Click(f, "Ok_Button")
+                       Tap(f, "CancelButton_Renamed")
+                   End Sub)
         Ui.Answer(DialogResult.OK)
         InList(main, Sub(cl)
                          Choose(cl, If(mode = 1, "Aのコピー", "A"))
