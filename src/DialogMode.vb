@@ -78,14 +78,14 @@ Public Class DialogMode
             If OpenSysFileType = 1 Then
                 SystemFileUpdate()
                 MessageBox.Show("設定ファイルが変更されたので、プログラムを再起動します。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Hand)
-                Application.Restart()
+                Me.DialogResult = DialogResult.Retry
             End If
         ElseIf (RadioButton2.Checked = True) Then
             '共通システムファイルへのコピー
             If OpenSysFileType = 0 Then
                 SystemFileUpdate()
                 MessageBox.Show("設定ファイルが変更されたので、プログラムを再起動します。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Hand)
-                Application.Restart()
+                Me.DialogResult = DialogResult.Retry
             End If
         End If
 

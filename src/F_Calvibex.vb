@@ -810,7 +810,12 @@ Friend Class F_Calvibex
     End Sub
 
     Private Sub mnuSystemFile_Click(sender As Object, e As EventArgs) Handles mnuSystemFile.Click
-        DialogMode.ShowDialog()
+        ' Restarted only once the dialog's loop has ended: closing the window then ends this program (lock
+        ' released, position saved) before Application.Restart starts the next one.
+        If DialogMode.ShowDialog() = DialogResult.Retry Then
+            Me.Close()
+            Application.Restart()
+        End If
     End Sub
 
 

@@ -67,50 +67,84 @@ Public Class SettingsTests
         App.Close()
     End Sub
 
-    ''' <summary>Chooses per-user (RadioButton1) or shared (RadioButton2) files; returns what Application.Restart threw.</summary>
-    Private Shared Function Switch(ByVal start As CallaVel.F_Calvibex, ByVal radio As String) As Exception
-        Dim restart As Exception = Nothing
-        Ui.OnModal(Sub(f)
-                       Ui.Ctl(Of RadioButton)(f, radio).Checked = True
-                       f.BeginInvoke(Sub()
-                                         Try
-                                             Ui.Click(f, "Setting_Button")
-                                         Catch ex As Exception
-                                             restart = ex
-                                         End Try
-                                     End Sub)
-                   End Sub)
-        Ui.Answer(DialogResult.OK)
-        Ui.Run(Sub() Ui.Click(start, "mnuSystemFile"))
-        Assert.Equal("設定ファイルが変更されたので、プログラムを再起動します。", Ui.Boxes(1))
-        Return restart
-    End Function
-
-    ' The test runner has no entry assembly, so Application.Restart throws NotSupportedException before it
-    ' closes anything; the restart is then the main form started again as My.Application starts it. The
-    ' event log's accounts show which files the restarted program works on.
-    <Fact>
-    Public Sub SwitchingTheSystemFilesCopiesThemSavesTheChoiceAndRestartsOnThem()
-        Dim start = Main()
-        Dim restart = Function() As String
-                          App.Close()
-                          start = App.Start()
-                          Dim accounts As String = Nothing
-                          LogsTests.Open(start, "mnuEventLog", True, Sub(f) accounts = String.Join(",", Ui.Ctl(Of DataGridView)(f, "DataGridView1").Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("Account").Value)))
-                          Return accounts
-                      End Function
-        Assert.IsType(Of NotSupportedException)(Switch(start, "RadioButton2"))
-        Assert.Equal(1, ClassRegistry.getSysFileType())
-        For Each name In {"bppRule.nbs", "bpReg.nbs", "bppLog.nbs"}
-            Assert.True(File.Exists(Path.Combine(strCommonAppDataPath.Replace("\", "/"), name)), name)
+    ''' <summary>
+    ''' In a child runner, the nth program (RESTART_CHILD = n): runs the program as its Sub Main does (the
+    ''' program is then the entry assembly, so Application.Restart starts this runner again as n + 1), lists
+    ''' 設定 > 受信メール設定 and, in the first two, switches to the other location; prints each box met.
+    ''' </summary>
+    Private Shared Sub RunProgram(ByVal n As Integer)
+        Console.OutputEncoding = Text.Encoding.UTF8
+        Console.WriteLine("PID " & Process.GetCurrentProcess().Id)
+        Environment.SetEnvironmentVariable("RESTART_CHILD", CStr(n + 1))
+        For i = 1 To If(n < 3, 3, 1)
+            Ui.OnModal(Sub(f)
+                           Console.WriteLine(Ui.Boxes.Last())
+                           If TypeOf f Is CallaVel.ConnectList Then
+                               Console.WriteLine("LISTED " & String.Join(",", Ui.Ctl(Of ListView)(f, "ListView1").Items.Cast(Of ListViewItem)().Select(Function(r) r.Text)))
+                               Ui.Click(f, "CloseButton")
+                           ElseIf TypeOf f Is CallaVel.DialogMode Then
+                               Ui.Ctl(Of RadioButton)(f, If(Ui.Ctl(Of RadioButton)(f, "RadioButton1").Checked, "RadioButton2", "RadioButton1")).Checked = True
+                               f.BeginInvoke(Sub() Ui.Click(f, "Setting_Button"))
+                           Else
+                               f.DialogResult = DialogResult.OK
+                           End If
+                       End Sub)
         Next
-        ReDim rtnInfo(1)
-        rtnInfo(1).Account = "共通"
-        addEventLogStart(1)
-        Assert.Equal("共通", restart())
-        Assert.IsType(Of NotSupportedException)(Switch(start, "RadioButton1"))
-        Assert.Equal(0, ClassRegistry.getSysFileType())
-        Assert.Equal("", restart())
-        App.Close()
+        Ui.Run(Sub()
+                   AddHandler CallaVel.My.MyProject.Application.Startup,
+                       Sub()
+                           Dim main = CallaVel.My.MyProject.Forms.F_Calvibex
+                           AddHandler main.Shown, Sub()
+                                                      Ui.Click(main, "mnuServer")
+                                                      If n < 3 Then Ui.Click(main, "mnuSystemFile") Else main.Close()
+                                                  End Sub
+                       End Sub
+                   AppDomain.CurrentDomain.ExecuteAssemblyByName("CallaVel")
+               End Sub)
+        ' As the program's process does when its Sub Main returns (the runner's domain unload can hang here).
+        Environment.Exit(0)
+    End Sub
+
+    ' Issue 15: per-user -> shared -> per-user from the running program: each program ends and the restarted one opens,
+    ' without the "already running" box, on the files chosen, whose rules it lists.
+    <Fact>
+    Public Sub SwitchingTheSystemFilesRestartsTheProgramOnThem()
+        Dim n = CInt(If(Environment.GetEnvironmentVariable("RESTART_CHILD"), "0"))
+        If n > 0 Then
+            RunProgram(n)
+            Return
+        End If
+        App.NewUser()
+        ClassRegistry.setLicensingValue()
+        For Each place In {App.UserData, App.SharedData}
+            Directory.CreateDirectory(place)
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "bppRule.nbs"), Path.Combine(place, "bppRule.nbs"))
+            Receive.Rx.Rows(Path.Combine(place, "bppRule.nbs"), "INSERT INTO ConnectRule (SettingName, ReceiveMethod, Validity, SettingState) VALUES (?, 0, 1, 0)", If(place = App.UserData, "個人", "共通"))
+        Next
+        Dim psi As New ProcessStartInfo("mono", "xunit.console.exe CallaVel.Tests.dll -noshadow -method CallaVel.Tests.SettingsTests.SwitchingTheSystemFilesRestartsTheProgramOnThem") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory}
+        psi.EnvironmentVariables("RESTART_CHILD") = "1"
+        Dim lines As New List(Of String), closed As New Threading.ManualResetEvent(False), allEnded As Boolean
+        Using p = Process.Start(psi)
+            ' The output closes when every program (each writes to it) has ended.
+            AddHandler p.OutputDataReceived, Sub(s, e)
+                                                 If e.Data Is Nothing Then closed.Set() Else SyncLock lines : lines.Add(e.Data) : End SyncLock
+                                             End Sub
+            p.BeginOutputReadLine()
+            allEnded = closed.WaitOne(90000)
+            ' Any program still running is ended here.
+            SyncLock lines
+                For Each line In lines.Where(Function(l) l.StartsWith("PID "))
+                    Try
+                        Process.GetProcessById(CInt(line.Substring(4))).Kill()
+                    Catch ex As Exception
+                    End Try
+                Next
+            End SyncLock
+            closed.WaitOne(10000)
+        End Using
+        Assert.DoesNotContain("PeltaVoは既に起動しているので二重に起動することはできません。", lines)
+        Assert.Equal({"LISTED 個人", "LISTED 共通", "LISTED 個人"}, lines.Where(Function(l) l.StartsWith("LISTED ")))
+        Assert.True(allEnded, String.Join(vbLf, lines))
     End Sub
 End Class
