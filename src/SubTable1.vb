@@ -40,8 +40,8 @@ Module SubTable1
                 If Mid(tmpData, StartPos - 2, 2) = vbCrLf Then
                     ' Each record runs from its label up to the next label, and the first runs to
                     ' the end of the message. Labels at 10, 50 and 90 in a 120-character message
-                    ' give Mid(10, 110), Mid(50, 40) and Mid(90, 30).
-                    subData = Mid(tmpData, StartPos, tmpStrLen - StartPos)
+                    ' give Mid(10, 111), Mid(50, 40) and Mid(90, 31).
+                    subData = Mid(tmpData, StartPos, tmpStrLen - StartPos + If(tmpStrLen = Len(tmpData), 1, 0))
                     Call setSubTextData(subData)
                     tmpRtn = addSubNewData()
 

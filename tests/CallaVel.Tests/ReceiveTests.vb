@@ -226,6 +226,21 @@ Namespace Receive
         End Sub
 
         <Fact>
+        Public Sub SubTable1ValueAtTheEndOfAnEmlIsStored()
+            Dim main = Setup("CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
+                "CREATE TABLE Items (ID INTEGER PRIMARY KEY AUTOINCREMENT, OrderID LONG, Item VARCHAR(50), Price LONG)")
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            File.WriteAllText(Path.Combine(Work, "main.csv"), """氏名："",""Name""" & vbCrLf)
+            File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf & """単価："",""Price""" & vbCrLf)
+            File.WriteAllText(Path.Combine(dir, "1.eml"), Mail("注文", "氏名：木村" & vbLf & "品名：ペン" & vbLf & "単価：100" & vbLf & "品名：インク" & vbLf & "単価：200").TrimEnd().Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir, "TableName", "Orders", "TableMode", 2, "Separator", 11, "ExcelFileName", Path.Combine(Work, "main.csv"),
+                 "subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "Items", "subLinkName", "ID", "mainLinkName", "OrderID")
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("1,1,ペン,100|2,1,インク,200", Rows(Target, "SELECT * FROM Items"))
+        End Sub
+
+        <Fact>
         Public Sub AttachmentsAreSavedAndTheirPathsStored()
             Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), File1 VARCHAR(255), File2 VARCHAR(255))")
             Dim part = Function(type As String, name As String, b64 As String) "--b1" & vbLf & "Content-Type: " & type & "; name=""" & name & """" & vbLf &
