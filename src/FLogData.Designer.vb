@@ -92,6 +92,7 @@ Partial Class FLogData
         '
         'DataGridView1
         '
+        Me.DataGridView1.AllowUserToAddRows = False
         Me.DataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.DataGridView1.Location = New System.Drawing.Point(0, 27)
         Me.DataGridView1.Margin = New System.Windows.Forms.Padding(2, 3, 2, 3)

@@ -124,25 +124,40 @@ Public Class LogsTests
     End Sub
 
     ' A cell clicked a second time is being edited: the row deleted then leaves the grid as it left the file.
+    ' The bottom row deleted next leaves a data row current, and all the rest go after it.
     <Theory>
     <InlineData("mnuEventLog", "eventLog", "Account", True)>
     <InlineData("mnuErrLog", "errorLog", "subject", True)>
     <InlineData("mnuReceiveLog", "receiveLog", "HeaderSubject", False)>
-    Public Sub TheRowOfACellBeingEditedIsTheOneDeleted(ByVal menu As String, ByVal table As String, ByVal key As String, ByVal modal As Boolean)
+    Public Sub TheRowOfACellBeingEditedThenTheBottomRowThenAllAreDeleted(ByVal menu As String, ByVal table As String, ByVal key As String, ByVal modal As Boolean)
         App.NewUser()
         Dim main = App.Start()
         For i = 1 To 3
             Seed(i)
         Next
-        Dim shown As String = Nothing
+        Dim shown As String = Nothing, fileAfter As String = Nothing, top As String = Nothing, afterBottom As String = Nothing, left As Integer = -1
+        Dim ok As Action(Of Form) = Sub(b) b.DialogResult = DialogResult.OK
         Open(main, menu, modal, Sub(f)
                                     Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+                                    Dim listed = Function() String.Join("|", grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(key).Value)).OrderBy(Function(x) x))
                                     grid.CurrentCell = grid.Rows(1).Cells(key)
                                     grid.BeginEdit(False)
                                     Ui.Click(f, "mnuDelete")
-                                    shown = String.Join("|", grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(key).Value)).OrderBy(Function(x) x))
-                                End Sub, Sub(b) b.DialogResult = DialogResult.OK)
-        Assert.Equal(Sql("SELECT " & key & " FROM " & table & " ORDER BY 1"), shown)
+                                    shown = listed()
+                                    fileAfter = Sql("SELECT " & key & " FROM " & table & " ORDER BY 1")
+                                    top = CStr(grid.Rows(0).Cells(key).Value)
+                                    grid.CurrentCell = grid.Rows(1).Cells(key)
+                                    Ui.Click(f, "mnuDelete")
+                                    Assert.Equal(top, CStr(grid.CurrentRow.Cells(key).Value))
+                                    afterBottom = listed() & " = " & Sql("SELECT " & key & " FROM " & table & " ORDER BY 1")
+                                    Ui.Click(f, "mnuAllDel")
+                                    left = grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow)
+                                End Sub, ok, ok, ok, ok)
+        Assert.Equal(fileAfter, shown)
+        Assert.Equal(top & " = " & top, afterBottom)
+        Assert.EndsWith("を全て削除しました。", Ui.Boxes.Last())
+        Assert.Equal(0, left)
+        Assert.Equal("", Sql("SELECT * FROM " & table))
     End Sub
 
     <Fact>

@@ -37,17 +37,25 @@ Public Class OutputDbTests
         Return OutDb.Query(Target, "SELECT group_concat(ID) FROM (SELECT ID FROM Orders ORDER BY ID)")
     End Function
 
-    ' Deletes the grid's current row, its cell being edited (clicked a second time), then all the form shows, each confirmed;
-    ' the grid then shows the IDs left.
+    ' Deletes the grid's current row, its cell being edited (clicked a second time), then the bottom row, then all the form
+    ' shows, each confirmed; the grid then shows the IDs left, a data row current after the bottom one went.
     Private Sub DeleteOneThenAll(ByVal f As Form, ByVal one As String, ByVal gridRows As Integer, ByVal idsAfterOne As String, ByVal shownAfterOne As String)
         Dim grid = Ui.Ctl(Of DataGridView)(f, "DataGridView1")
+        Dim shown = Function() String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("ID").Value))
         Assert.Equal(gridRows, grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
         grid.BeginEdit(False)
         Ui.Click(f, one)
         Assert.Equal(idsAfterOne, Ids())
-        Assert.Equal(shownAfterOne, String.Join(",", grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("ID").Value)))
+        Assert.Equal(shownAfterOne, shown())
+        Dim bottom = shownAfterOne.Split(","c).Last()
+        grid.CurrentCell = grid.Rows(grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow) - 1).Cells("ID")
+        Ui.Click(f, one)
+        Assert.Equal(String.Join(",", idsAfterOne.Split(","c).Where(Function(i) i <> bottom)), Ids())
+        Assert.Equal(shownAfterOne.Substring(0, shownAfterOne.Length - bottom.Length - 1), shown())
+        Assert.Equal(shown().Split(","c).Last(), CStr(grid.CurrentRow.Cells("ID").Value))
         Ui.Click(f, "mnuAllDel")
         Assert.Equal("全てのデータを削除しました。", Ui.Boxes.Last())
+        Assert.Equal("", shown())
         Ui.Click(f, "mnuExit")
     End Sub
 
@@ -68,7 +76,7 @@ Public Class OutputDbTests
                     grid.CurrentCell = grid.Rows(1).Cells(0)
                     DeleteOneThenAll(f, "mnuDelete", 5, "1,3,4,5", "1,3,4,5")
                 End Sub)
-        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("", Sub(m) Ui.Click(m, "LookDb"))
         Assert.Equal("", Ids())
     End Sub
@@ -90,15 +98,16 @@ Public Class OutputDbTests
     <Fact>
     Public Sub DuplicateRowsOfTheFieldAreShownAndDeleted()
         Ui.OnModal(Sub(f) DeleteOneThenAll(f, "mnuDel", 3, "1,3,4,5", "3,4"))
-        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Name", Sub(m) Ui.Click(m, "DupliRecord"))
-        Assert.Equal("1,5", Ids())
+        ' Delete-all takes the rows whose value is still duplicated in the table: 3 is the only "b" left.
+        Assert.Equal("1,3,5", Ids())
     End Sub
 
     <Fact>
     Public Sub TrueRowsOfAYesNoFieldAreShownAndDeleted()
         Ui.OnModal(Sub(f) DeleteOneThenAll(f, "mnuDel", 3, "2,3,4,5", "3,5"))
-        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        Ui.Answer(DialogResult.OK, DialogResult.OK, DialogResult.OK, DialogResult.OK)
         Open("Sent", Sub(m) Ui.Click(m, "TrueRecord"))
         Assert.Equal("2,4", Ids())
     End Sub
