@@ -13,7 +13,7 @@ export POP3_DIR=${POP3_DIR:-/tmp/callavel-pop3} POP3_PORT=${POP3_PORT:-11110} PO
 # SKIP_SERVERS=1 leaves the servers to whoever runs them already.
 [ -n "${SKIP_SERVERS:-}" ] || for s in tests/*/start.sh; do bash "$s"; done
 log=$(mktemp)
-(cd "$out" && timeout 3000 xvfb-run -a -s "-screen 0 1600x1200x24" mono xunit.console.exe CallaVel.Tests.dll -noshadow -verbose "$@") 2>&1 | tee "$log" | grep -v "\[STARTING\]\|\[FINISHED\]"
+(cd "$out" && timeout 3000 xvfb-run -a -s "-screen 0 1600x1200x24" mono xunit.console.exe CallaVel.Tests.dll -noshadow -verbose "$@") 2>&1 | tee "$log" | grep -av "\[STARTING\]\|\[FINISHED\]"
 [ -n "${SKIP_SERVERS:-}" ] || for s in tests/*/stop.sh; do bash "$s"; done
 sum=$(grep -E "Total: [0-9]+" "$log" | tail -1)
 total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$sum"); failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$sum")

@@ -50,7 +50,7 @@ Public Class LogsTests
                          End Try
                          f.Close()
                      End Sub
-        If modal Then Ui.OnModal(Sub(f) f.BeginInvoke(Sub() script(f)))
+        If modal Then Ui.OnModal(script)
         For Each b In boxes
             Ui.OnModal(b)
         Next

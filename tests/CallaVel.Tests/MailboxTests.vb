@@ -18,21 +18,19 @@ Namespace Receive
 
         ' Opens the form from the main menu, chooses the rule, lists the mails, runs act and closes the form (QUIT);
         ' returns the boxes met.
-        ' act runs after the modal handler has returned, so the boxes it opens are answered as queued; it
-        ' records what it sees for the test to check afterwards.
+        ' act runs within the modal handler, so the form is not taken for a new box while a listing pumps messages;
+        ' the boxes it opens are answered as queued; it records what it sees for the test to check afterwards.
         Private Function Maintain(ByVal act As Action(Of FMailDel)) As List(Of String)
             Dim d As FMailDel = Nothing
             Ui.OnModalFirst(Sub(f)
                                 d = CType(f, FMailDel)
                                 d.SelectRule.SelectedItem = "保守"
                                 Ui.Click(d, "ToolStripButton1")
-                                d.BeginInvoke(Sub()
-                                                  Try
-                                                      act(d)
-                                                  Finally
-                                                      d.Close()
-                                                  End Try
-                                              End Sub)
+                                Try
+                                    act(d)
+                                Finally
+                                    d.Close()
+                                End Try
                             End Sub)
             Ui.Run(Sub() Ui.Click(main, "mnuMailDel"))
             Dim boxes = Ui.Boxes.ToList()
