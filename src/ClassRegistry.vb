@@ -413,6 +413,7 @@ Module ClassRegistry
         Try
             Dim rkeySetting2 As RegistryKey = Registry.CurrentUser.OpenSubKey(rkey)
             getVersionValue = rkeySetting2.GetValue("Version").ToString
+            rkeySetting2.Close()
         Catch ex As System.NullReferenceException
             Dim rkeySetting2 As RegistryKey = Registry.CurrentUser.CreateSubKey(rkey)
             getVersionValue = ""
@@ -576,6 +577,7 @@ Module ClassRegistry
             ' A missing key or value falls back to the default position string below and creates
             ' the key.
             getWindowPos = rkeySetting2.GetValue("WindowPos").ToString
+            rkeySetting2.Close()
         Catch ex As System.NullReferenceException
             Dim rkeySetting2 As RegistryKey = Registry.CurrentUser.CreateSubKey(rkey)
             getWindowPos = "2,-4,-4,1288,778"
@@ -695,6 +697,7 @@ Module ClassRegistry
         Try
             Dim rkeySetting As RegistryKey = Registry.CurrentUser.OpenSubKey(rkey)
             getSysFileType = CType(rkeySetting.GetValue("SystemFile"), Short)
+            rkeySetting.Close()
         Catch ex As System.NullReferenceException
             Dim rkeySetting As RegistryKey = Registry.CurrentUser.CreateSubKey(rkey)
             getSysFileType = 0
