@@ -411,6 +411,7 @@ Friend Class ConnectList
 		Dim tmpCryptFlag As String
 
 		Dim MyCnS As New OleDbConnection
+		Try
 		MyCnS.ConnectionString = setDefNbitConnectionString()
 		MyCnS.Open()
 
@@ -519,7 +520,9 @@ Friend Class ConnectList
 				dbUserID = PopQueryTable.Item("dbUserID").ToString.Trim
 			End If
 		End While
+		Finally
 		MyCnS.Close()
+		End Try
 
 		Return (0)
 	End Function
@@ -550,11 +553,15 @@ Friend Class ConnectList
                 li = ListView1.Items(iCnt)
                 ' ListViewから設定名取得
                 ' 設定テーブルからデータ取得（共通）
-                If getSettingData(li.Text) <> 0 Then
-                    ' A rule whose file check fails keeps both its shown status and its stored
-                    ' SettingState.
+                Try
+                    If getSettingData(li.Text) <> 0 Then
+                        ' A rule whose file check fails keeps both its shown status and its stored
+                        ' SettingState.
+                        Continue For
+                    End If
+                Catch exc As Exception
                     Continue For
-                End If
+                End Try
                 ' 以降、同じボタン押下時の操作
                 ret = 0
                 ' POP3ConnectTest returning -1 counts as failure. For eml import the only check is
@@ -615,10 +622,12 @@ Friend Class ConnectList
                     qCmd.Connection = myCn2
                     myCn2.Open()
 
-                    ' Only SettingState is written: -1 for 不可 and 0 otherwise. Validity is left
-                    ' for 状態変更.
+                    ' SettingState is written: -1 for 不可 and 0 otherwise. A 無効 row also has
+                    ' Validity cleared so it stays 無効 on reload; enabling is left for 状態変更.
                     If ListView1.Items(iCnt).SubItems(3).Text = "不可" Then
                         qCmd.CommandText = "UPDATE ConnectRule SET SettingState= -1 WHERE SettingName = ?;"
+                    ElseIf ListView1.Items(iCnt).SubItems(3).Text = "無効" Then
+                        qCmd.CommandText = "UPDATE ConnectRule SET SettingState= 0, Validity = False WHERE SettingName = ?;"
                     Else
                         qCmd.CommandText = "UPDATE ConnectRule SET SettingState= 0 WHERE SettingName = ?;"
                     End If
@@ -626,6 +635,7 @@ Friend Class ConnectList
                     qCmd.ExecuteNonQuery()
 
                 Catch exc As Exception
+                    MessageBox.Show("受信メール設定「" & ListView1.Items(iCnt).Text & "」の状態保存の際にエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Finally
                     If myCn2 IsNot Nothing Then
                         myCn2.Close()
