@@ -55,13 +55,16 @@ Public Class DialogMode
                 End If
 
                 ' These paths are set only after all three checks pass. If any step throws, they
-                ' keep their earlier values while SysFileType stays 1.
+                ' keep their earlier values and SysFileType is restored.
                 defNbitFile = (strCommonAppDataPath & "\bppRule.nbs")
                 regFileName = (strCommonAppDataPath & "\bpReg.nbs")
                 eventLogFileName = (strCommonAppDataPath & "\bppLog.nbs")
                 logFileName = (strCommonAppDataPath & "\bppLog.nbs")
 
             Catch ex As Exception
+                SysFileType = OpenSysFileType
+                MessageBox.Show(ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
         End If
 
@@ -108,7 +111,10 @@ Public Class DialogMode
             sec.AddAccessRule(rule)
             'FileSecurityオブジェクトをファイルに設定する
             fs.SetAccessControl(sec)
+        Catch ex As PlatformNotSupportedException
+            ' Monoではアクセス権は設定できない
         Catch ex As Exception
+            MessageBox.Show(ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub
