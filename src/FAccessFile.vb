@@ -133,9 +133,9 @@ Friend Class FAccessFile
 		'アクセス接続文字列作成(Access2007～用)_
 		cmdSQL = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strAccFile & ";"
 		Conn = New System.Data.OleDb.OleDbConnection(cmdSQL)
-		Conn.Open()
 		
 		Try
+			Conn.Open()
 			
 			Select Case FldType.Text
 				Case "オートナンバー"
@@ -449,6 +449,7 @@ Friend Class FAccessFile
 		Catch exc As Exception
 			MessageBox.show("空文字列の許可時にエラーが発生しました", Module_Main._AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Finally
+			If cata IsNot Nothing AndAlso cata.ActiveConnection IsNot Nothing Then cata.ActiveConnection.Close()
 			cata = Nothing
 			col = Nothing
 		End Try
@@ -495,9 +496,8 @@ Friend Class FAccessFile
 		
 		Conn = New System.Data.OleDb.OleDbConnection(connStr)
 		
-		Conn.Open()
-		
 		Try
+			Conn.Open()
 			Comm = New System.Data.OleDb.OleDbCommand("CREATE TABLE " & QuoteName(AccessTable.Text), Conn)
 			Comm.ExecuteNonQuery()
 			' Closed before getTableList, which opens its own connection to reload the combo box.
@@ -519,9 +519,8 @@ Friend Class FAccessFile
 		
 		Conn = New System.Data.OleDb.OleDbConnection(connStr)
 		
-		Conn.Open()
-		
 		Try
+			Conn.Open()
 			' Removes the selected table together with all its rows.
 			Comm = New System.Data.OleDb.OleDbCommand("DROP TABLE " & QuoteName(AccessTable.Text), Conn)
 			Comm.ExecuteNonQuery()

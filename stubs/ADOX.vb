@@ -32,9 +32,18 @@ Namespace Global.ADOX
 
         Public Sub let_ActiveConnection(ByVal Connection As Object)
             If TypeOf Connection Is ADODB.Connection Then Connection = CType(Connection, ADODB.Connection).ConnectionString
+            ' A connection set before is let go, as ADOX releases it.
+            If Me.connection IsNot Nothing Then Me.connection.Close()
             Me.connection = New OleDbConnection(CStr(Connection))
             Me.connection.Open()
         End Sub
+
+        ' The connection the catalog works through; its Close releases the file.
+        Public ReadOnly Property ActiveConnection As Object
+            Get
+                Return connection
+            End Get
+        End Property
 
         Friend Function Execute(ByVal sql As String) As OleDbCommand
             Return New OleDbCommand(sql, connection)
