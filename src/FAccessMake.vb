@@ -64,6 +64,7 @@ Friend Class FAccessMake
         ' The same string is used first to create the file and then to connect to it.
         SQL = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & AccFileName & ";" & ";Jet OLEDB:Engine Type=" & 6 & ";"
         '3)Accessファイルの生成
+        Dim Made As Boolean = False
         Try
 
             Dim cat As Catalog
@@ -78,20 +79,24 @@ Friend Class FAccessMake
             tbl = New Table()
             tbl.Name = AccTableName
             cat.Tables.Append(tbl)
+            VB.CallByName(cat.ActiveConnection, "Close", VB.CallType.Method)
+            Made = True
 
         Catch ex As Exception
             Call MessageBox.Show("Accessファイル作成時にエラーが発生しました", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            '選択状態WK
-            Dim temp As FAccessFile
-            ' Runs after success and after the error message alike; the validation exits come
-            ' before Try, so both names are always set here.
-            temp = My.Forms.FAccessFile
-            temp.AccessFile.Text = AccFileName
-            temp.AccessTable.Text = AccTableName
-            ' This form closes before the next dialog is shown modally.
-            Close()
-            temp.ShowDialog()
+            If Made Then
+                '選択状態WK
+                Dim temp As FAccessFile
+                ' Runs only after the file and table were created; the validation exits come
+                ' before Try, so both names are always set here.
+                temp = My.Forms.FAccessFile
+                temp.AccessFile.Text = AccFileName
+                temp.AccessTable.Text = AccTableName
+                ' This form closes before the next dialog is shown modally.
+                Close()
+                temp.ShowDialog()
+            End If
         End Try 'DB
 
     End Sub
