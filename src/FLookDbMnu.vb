@@ -69,7 +69,7 @@ Friend Class FLookDbMnu
                 EXPCSV_FILE = dlg.FileName
                 ExportCSV(dtSetLog, "EXPCSV", EXPCSV_FILE)
             Else
-                EXPCSV_FILE = "" : Exit Sub
+                EXPCSV_FILE = "" : dlg.Dispose() : Exit Sub
             End If
             dlg.Dispose()
 
@@ -104,7 +104,7 @@ Friend Class FLookDbMnu
         For i As Integer = 0 To tbl.Rows.Count - 1
             For j As Integer = 0 To tbl.Columns.Count - 1
                 '各項目をカンマで区切って結合
-                txt.Append(tbl.Rows(i)(j))
+                txt.Append(CsvValue(tbl.Rows(i)(j).ToString()))
                 If j < tbl.Columns.Count - 1 Then
                     txt.Append(",")
                 End If
@@ -114,7 +114,7 @@ Friend Class FLookDbMnu
         Next
 
         'ファイルに書き込む
-        Dim sw As StreamWriter
+        Dim sw As StreamWriter = Nothing
         Try
             sw = New StreamWriter(DataTarget, False, System.Text.Encoding.GetEncoding("shift-jis"))
             sw.Write(txt.ToString())
@@ -122,6 +122,10 @@ Friend Class FLookDbMnu
             sw.Close()
         Catch ex As Exception
             Throw ex
+        Finally
+            If sw IsNot Nothing Then
+                sw.Close()
+            End If
         End Try
 
     End Sub
@@ -158,6 +162,7 @@ Friend Class FLookDbMnu
             Cm.ExecuteNonQuery()
             MessageBox.Show("空白を除去しデータベースを更新しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
+            MessageBox.Show("データベースを更新する際にエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If Cn IsNot Nothing Then
                 Cn.Close()
@@ -204,6 +209,7 @@ Friend Class FLookDbMnu
             rd.Close()
 
         Catch ex As Exception
+            MessageBox.Show("設定を読み込む際にエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If Cn IsNot Nothing Then
                 Cn.Close()
@@ -257,13 +263,14 @@ Friend Class FLookDbMnu
                         TargetField.Items.Add(Rd.GetName(i))
                     Next
                 Case 10, 11
-                    Cm = New OleDbCommand("SELECT * FROM " & TargetTable.Text & "$", Cn)
+                    Cm = New OleDbCommand("SELECT * FROM [" & TargetTable.Text & "$]", Cn)
                     Rd = Cm.ExecuteReader
                     For i = 0 To Rd.FieldCount - 1
                         TargetField.Items.Add(Rd.GetName(i))
                     Next
             End Select
         Catch ex As Exception
+            MessageBox.Show("フィールド名を取得する際にエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If Cn IsNot Nothing Then
                 Cn.Close()
@@ -357,6 +364,7 @@ Friend Class FLookDbMnu
             Loop
             rd.Close()
         Catch ex As Exception
+            MessageBox.Show("設定を読み込む際にエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If Cn IsNot Nothing Then
                 Cn.Close()
@@ -399,6 +407,8 @@ Friend Class FLookDbMnu
                 Case Else
             End Select
         Catch ex As Exception
+            MessageBox.Show("フィールドの型を確認する際にエラーが発生しました。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         Finally
             If Cn IsNot Nothing Then
                 Cn.Close()

@@ -1242,6 +1242,13 @@ Base64_Pass:
         End Try
     End Sub
 
+    Public Function CsvValue(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
+
     Public Function getBoundary() As String
 
         Dim sp As Integer
