@@ -5,7 +5,7 @@ Public Class FPeriod
 
         Dim OleCmd As OleDbCommand
         'データリーダー
-        Dim OleRd As OleDbDataReader
+        Dim OleRd As OleDbDataReader = Nothing
         Dim sSettingName As String
 
         Try
@@ -29,7 +29,10 @@ Public Class FPeriod
             OleRd.Close()
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If OleRd IsNot Nothing Then OleRd.Close()
+            OleCn.Dispose()
         End Try
         Try
             Dim today As DateTime = DateTime.Now
