@@ -124,7 +124,7 @@ Partial Friend Class FRegist
             rstObj.Close()
             conObj.Close()
         Catch ex As Exception
-            '処理なし
+            MessageBox.Show("添付保存フィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Close on an ADO.NET connection that is already closed does nothing, so this second
             ' close is harmless after the one in Try and covers paths where an exception left the
@@ -186,7 +186,7 @@ Partial Friend Class FRegist
             rstObj.Close()
             conObj.Close()
         Catch ex As Exception
-            '処理なし
+            MessageBox.Show("本文出力フィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If conObj IsNot Nothing Then
                 conObj.Close()
@@ -242,7 +242,7 @@ Partial Friend Class FRegist
             rstObj.Close()
             conObj.Close()
         Catch ex As Exception
-            '処理なし
+            MessageBox.Show("照合フィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If conObj IsNot Nothing Then
                 conObj.Close()
@@ -296,7 +296,7 @@ Partial Friend Class FRegist
             rstObj.Close()
             conObj.Close()
         Catch ex As Exception
-            '処理なし
+            MessageBox.Show("照合結果反映フィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If conObj IsNot Nothing Then
                 conObj.Close()
