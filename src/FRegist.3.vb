@@ -180,7 +180,7 @@ Partial Class FRegist
                 For Each MyDr As DataRow In MyDs.Tables("T_Setting").Rows
                     ' Several columns below are read with no DBNull check: the Boolean flags,
                     ' Pop3Port, MarkFld, CollateFld, MessageFld, SubjectMode, ServerName and
-                    ' dbPassword. A null in any of them throws into the empty Catch. That skips
+                    ' dbPassword. A null in any of them throws into the Catch, which reports it. That skips
                     ' every field after it, but the connection is still closed and the list setup
                     ' after the Try still runs.
                     ID.Text = CStr(MyDr("ID"))
@@ -282,7 +282,7 @@ Partial Class FRegist
                     End If
 
                     '受信モード
-                    If MyDr("TableMode") = 4 Then
+                    If Not IsDBNull(MyDr("TableMode")) AndAlso MyDr("TableMode") = 4 Then
                         Validity.Text = "この受信メール設定を有効にする（照合モード）"
                     Else
                         Validity.Text = "この受信メール設定を有効にする"
@@ -577,6 +577,9 @@ Partial Class FRegist
             End If
 
         Catch ex As System.Exception
+            'エラーメッセージを表示する
+            MessageBox.Show("設定内容の読込時にエラーが発生しました",
+                _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
             If MyCn IsNot Nothing Then
                 MyCn.Close()
