@@ -418,7 +418,7 @@ Partial Friend Class FRegist
 			If Not String.IsNullOrEmpty(SMTPPort.Text) Then
 				row("SMTPPort") = SMTPPort.Text
 			Else
-				row("SMTPPort") = 110
+				row("SMTPPort") = 25
 			End If
 			row("SettingState") = 0 '最初の起動は受信設定として行う
 
