@@ -619,10 +619,10 @@ Partial Friend Class FRegist
             subTableName2.Text = ""
             subTable2LinkName.Text = ""
             subTable1LinkName.Text = ""
-            ' Option Strict Off lets the text in dbFileType be converted to a number for this
-            ' comparison. Codes 10 and 11 are the two Excel types set in setRegistForm, so for an
+            ' The text in dbFileType is compared as a string here, so an empty code is simply
+            ' no match. Codes 10 and 11 are the two Excel types set in setRegistForm, so for an
             ' Excel source the sub-table checkbox ends up unchecked and disabled after clearing.
-            If dbFileType.Text = 10 Or dbFileType.Text = 11 Then
+            If dbFileType.Text = "10" Or dbFileType.Text = "11" Then
                 subTableFlag.CheckState = CheckState.Unchecked
                 subTableFlag.Enabled = False
             End If
