@@ -608,21 +608,25 @@ Partial Friend Class FRegist
                     ' 2000-2003.
                     If Not (xxx.EndsWith(".mdb") Or xxx.EndsWith(".mde")) Then
                         System.Windows.Forms.MessageBox.Show("選択したファイルはAccess2000-2003ではありません。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        OpenFileDialog_DB.Dispose()
                         Exit Sub 'ファイル選択キャンセル
                     End If
                 ElseIf dbType = 1 Then 'Access2007-2016
                     If Not (xxx.EndsWith(".accdb") Or xxx.EndsWith(".accde") Or xxx.EndsWith(".accdr")) Then
                         System.Windows.Forms.MessageBox.Show("選択したファイルはAccess2007-2016ではありません。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        OpenFileDialog_DB.Dispose()
                         Exit Sub 'ファイル選択キャンセル
                     End If
                 ElseIf dbType = 10 Then 'Excel2000-2003
                     If Not (xxx.EndsWith(".xls")) Then
                         System.Windows.Forms.MessageBox.Show("選択したファイルはExcel2000-2003ではありません。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        OpenFileDialog_DB.Dispose()
                         Exit Sub 'ファイル選択キャンセル
                     End If
                 ElseIf dbType = 11 Then 'Excel2007-2016
                     If Not (xxx.EndsWith(".xlsx") Or xxx.EndsWith(".xlsm") Or xxx.EndsWith(".xlsb")) Then
                         System.Windows.Forms.MessageBox.Show("選択したファイルはExcel2007-2016ではありません。", _AssemblyName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        OpenFileDialog_DB.Dispose()
                         Exit Sub 'ファイル選択キャンセル
                     End If
                 End If
@@ -694,9 +698,9 @@ Partial Friend Class FRegist
                 End If
             End If
 
-            ' Only flag 0 reaches this step. It runs for the main table and for each checked sub
+            ' Only flags 0 and 1 reach this step. It runs for the main table and for each checked sub
             ' table.
-            If dbFileTypeFlag = 0 Or dbFileTypeFlag = 0 Then
+            If dbFileTypeFlag = 0 Or dbFileTypeFlag = 1 Then
                 'Access用
                 DBNullStringPermit((defFileName.Text), (defTableName.Text))
                 If subTableFlag.CheckState = System.Windows.Forms.CheckState.Checked Then
