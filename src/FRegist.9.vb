@@ -311,7 +311,7 @@ Partial Friend Class FRegist
             ' The dialog opens on the folder already entered when there is one.
             If String.IsNullOrEmpty(FileFolder.Text) = True Then
                 'デフォルトの選択フォルダを指定する
-                folderBrowseDlg.SelectedPath = "28"
+                folderBrowseDlg.SelectedPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
             Else
                 'デフォルトの選択フォルダを指定する
                 folderBrowseDlg.SelectedPath = FileFolder.Text
@@ -336,7 +336,7 @@ Partial Friend Class FRegist
                 '調査対象フォルダ内のファイル数を取得
                 files = Directory.GetFiles(FileFolder.Text)
                 ' If the path does not exist, GetFiles throws, and the Catch ends the handler
-                ' without any message.
+                ' after showing the error.
                 cntFile = files.Length
 
                 If cntFile = 0 Then
@@ -345,7 +345,7 @@ Partial Friend Class FRegist
             End If
 
         Catch exc As Exception
-
+            Windows.Forms.MessageBox.Show("フォルダーを参照できません。" & vbCrLf & exc.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -509,7 +509,7 @@ Partial Friend Class FRegist
     Private Sub SendTest_Button_Click(sender As System.Object, e As System.EventArgs) Handles SendTest_Button.Click
 
         ' Each empty field stops the send at the first one found, in this order: from, server, to,
-        ' port. Only emptiness is checked before the port text goes through CInt.
+        ' port. The port text must also be a whole number before it goes through CInt.
         If String.IsNullOrEmpty(FromAddress.Text) = True Then
             MessageBox.Show("送信元アドレスを入力してください。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
             Exit Sub
@@ -527,6 +527,12 @@ Partial Friend Class FRegist
 
         If String.IsNullOrEmpty(SMTPPort.Text) = True Then
             MessageBox.Show("ボート番号を入力してください。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
+            Exit Sub
+        End If
+
+        Dim smtpPortCheck As Integer
+        If Integer.TryParse(SMTPPort.Text, smtpPortCheck) = False Then
+            MessageBox.Show("ポート番号を正しく入力してください。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
             Exit Sub
         End If
 
@@ -608,8 +614,14 @@ Partial Friend Class FRegist
         Else
             Apop = 0    'APOP無効
         End If
-        ' The port text is converted only when the test runs. An empty box is not checked
-        ' beforehand here.
+        ' The port text is converted only when the test runs. Text that is not a whole number
+        ' stops the test with a message.
+        Dim pop3PortCheck As Integer
+        If Integer.TryParse(POP3Port.Text, pop3PortCheck) = False Then
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            MessageBox.Show("ポート番号を正しく入力してください。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Stop)
+            Exit Sub
+        End If
         POP3PortNum = CInt(POP3Port.Text) 'ポート番号
 
         rtn = POP3ConnectTest(0)
