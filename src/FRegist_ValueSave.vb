@@ -235,7 +235,7 @@ Partial Friend Class FRegist
                     Case Else
                         MessageBox.Show("「" & chkErrText & "」を入力(選択)してください。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Select
-                chkErrControl.SetFocus()
+                chkErrControl.Focus()
                 TextCheck = 1 
             Else
                 TextCheck = 0 
@@ -398,9 +398,10 @@ Partial Friend Class FRegist
             'テーブル名一覧表を作成
             For Each Myrow In MyTable.Rows
                 ' OLE DB reports Excel sheets as the sheet name followed by "$", so "Sheet1$"
-                ' becomes "Sheet1". A table name with no "$" gives -1 here, Substring throws, and
-                ' the whole list fails with the error message.
+                ' becomes "Sheet1". A table name with no "$", such as a named range, is not a sheet
+                ' and is left out.
                 lngSheetNameLen = Myrow.Item(2).IndexOf(Chr(36)) 
+                If lngSheetNameLen < 0 Then Continue For
 
                 strSheetName = Myrow.Item(2).Substring(0, lngSheetNameLen)
                 TargetComboBox.Items.Add(strSheetName) 
