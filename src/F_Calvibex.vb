@@ -30,7 +30,7 @@ Friend Class F_Calvibex
 
         Try
             strAppDataPath = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\Pelvolor\CallaVel"
-            Dim strAppDataPathV As String = Environment.UserName & "\AppData\Local\VisualStore\Program Files\CallaVel"
+            Dim strAppDataPathV As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\VisualStore\Program Files\CallaVel"
             strCommonAppDataPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Pelvolor\" & _AssemblyName
 
             If Not System.IO.Directory.Exists(strAppDataPath) Then
@@ -85,26 +85,12 @@ Friend Class F_Calvibex
 
         ClassRegistry.setFilePathValue()
 
-        RegVersion = ClassRegistry.getVersionValue()
-        Dim regVersionI As Integer
+        RegVersion = ClassRegistry.getVersionValue() 'レジストリのバージョン
 
-        If String.IsNullOrEmpty(RegVersion) Then 'レジストリのバージョン
-            regVersionI = 0
-        Else
-            ' Dots are removed before parsing, so "11.0.2" becomes 1102. This matches the form
-            ' built for the running version below.
-            regVersionI = Integer.Parse(RegVersion.Replace(".", ""))
-        End If
-
-        ' Digits are joined, not added: 11.0.5 becomes "1105" and then 1105. The major floor
-        ' "1100" is built the same way, so both compare with the registry value in this form.
-        Dim appVersionI As Integer = Integer.Parse(CStr(My.Application.Info.Version.Major) & CStr(My.Application.Info.Version.Minor) & CStr(My.Application.Info.Version.Build))
-        Dim appMajorVersionI As Integer = Integer.Parse(CStr(My.Application.Info.Version.Major) & "00")
-
-        ' Example: a stored "11.0.2" gives 1102. Running 11.0.5 gives an app value of 1105 and a
-        ' major floor of 1100. 1100 <= 1102 < 1105, so the system files are updated. A stored
-        ' version from another major, or an empty one (0), skips this.
-        If regVersionI >= appMajorVersionI And regVersionI < appVersionI Then
+        ' Example: a stored "11.0.2" with 11.0.5 running has the same major and is older, so the
+        ' system files are updated. A stored version from another major, or an empty one, skips
+        ' this.
+        If Not String.IsNullOrEmpty(RegVersion) AndAlso New Version(RegVersion).Major = My.Application.Info.Version.Major AndAlso New Version(RegVersion) < New Version(My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build) Then
             SystemFileUpdate()
         End If
 
@@ -448,6 +434,7 @@ Friend Class F_Calvibex
             For Each arg As String In cmdArgs
                 If arg.StartsWith("--auto") Then
                     AutoFlag = 1
+                    Exit For
                 Else
                     AutoFlag = 0
                 End If
@@ -730,6 +717,7 @@ Friend Class F_Calvibex
         oleDbConnection.ConnectionString = setLogConnectionString()
         oleDbCommand.Connection = oleDbConnection
         oleDbConnection.Open()
+        Try
 
         Dim backupFileName As String = ""
         Dim logSave1 As Short = ClassRegistry.getLogSave1()
@@ -796,13 +784,15 @@ Friend Class F_Calvibex
             oleDbCommand.CommandText = sqlCmdStr
             oleDbCommand.ExecuteNonQuery()
         End If
-        oleDbConnection.Close()
         ' When any retention value is unset, all three are written as 30 days. The purge then
         ' applies from the next launch.
         If logSave1 = -1 Or logSave2 = -1 Or logSave3 = -1 Then
             ' 30日保存をデフォルト指定
             Call ClassRegistry.setLogSave(30, 30, 30)
         End If
+        Finally
+            oleDbConnection.Close()
+        End Try
 
     End Sub
     Private Sub mnuLogDelete_Click(sender As Object, e As EventArgs) Handles mnuLogDelete.Click
@@ -906,7 +896,7 @@ Friend Class F_Calvibex
             Dim cmd2OleDb As OleDbCommand = New OleDbCommand()
             cmd2OleDb.Connection = fileOleDbConnection
             cmd2OleDb.CommandType = CommandType.Text
-            cmd2OleDb.CommandText = "SELECT * FROM " & System.IO.Path.GetFileName(targetTable)
+            cmd2OleDb.CommandText = "SELECT * FROM [" & System.IO.Path.GetFileName(targetTable) & "]"
             Dim rd As OleDbDataReader = cmd2OleDb.ExecuteReader()
 
             'csvに設定している行の数だけループ
