@@ -112,6 +112,7 @@ Partial Module Module_Main
                                         drow(fieldName) = getCurrency(fieldData(intCou))
                                         intRecCount += 1
                                     Catch err As Exception
+                                        blErr = True
                                     End Try
                                 End If
                             Case OleDbType.Date
