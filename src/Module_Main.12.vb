@@ -516,9 +516,9 @@ Partial Module Module_Main
                     insertValues.Add(TmpBdy)
 
                     strInsertSQL = "INSERT INTO " & MainTableName & " (" & strInsertFld & ") VALUES (" & strInsertVal & ")"
-                    Dim cmd As New System.Data.OleDb.OleDbConnection(setConnectionString())
+                    Using cmd As New System.Data.OleDb.OleDbConnection(setConnectionString())
                     cmd.Open()
-                    Dim rs As New OleDbCommand(strInsertSQL, cmd)
+                    Using rs As New OleDbCommand(strInsertSQL, cmd)
                     ' OLE DB binds "?" markers by position and ignores the "@p" names, so
                     ' insertValues must stay in the same order as the placeholders built in the
                     ' column loop, with the body last.
@@ -526,7 +526,9 @@ Partial Module Module_Main
                         rs.Parameters.AddWithValue("@p" & p, insertValues(p))
                     Next
                     rs.ExecuteNonQuery()
+                    End Using
                     cmd.Close()
+                    End Using
                 Case 30 'OLEDB
                     'Prepare Insert SQL
                     If strInsertFld = "" Then
@@ -538,15 +540,17 @@ Partial Module Module_Main
                     End If
                     insertValues.Add(TmpBdy)
                     strInsertSQL = "INSERT INTO " & MainTableName & " (" & strInsertFld & ") VALUES (" & strInsertVal & ")"
-                    Dim cmd As New System.Data.OleDb.OleDbConnection(setConnectionString())
+                    Using cmd As New System.Data.OleDb.OleDbConnection(setConnectionString())
 
                     cmd.Open()
-                    Dim rs As New OleDbCommand(strInsertSQL, cmd)
+                    Using rs As New OleDbCommand(strInsertSQL, cmd)
                     For p As Integer = 0 To insertValues.Count - 1
                         rs.Parameters.AddWithValue("@p" & p, insertValues(p))
                     Next
                     rs.ExecuteNonQuery()
+                    End Using
                     cmd.Close()
+                    End Using
                 Case 40, 50
                     'Prepare Insert SQL
                     If strInsertFld = "" Then
@@ -561,14 +565,16 @@ Partial Module Module_Main
                     strInsertSQL = "INSERT INTO " & MainTableName & " (" & strInsertFld & ") VALUES (" & strInsertVal & ")"
                     ' Flags 40 and 50 go through ODBC, which also binds "?" by position; the
                     ' column conversions above treat 40 specially, and 50 only for code 5 and bare names.
-                    Dim cmd As New System.Data.Odbc.OdbcConnection(setConnectionString())
+                    Using cmd As New System.Data.Odbc.OdbcConnection(setConnectionString())
                     cmd.Open()
-                    Dim rs As New System.Data.Odbc.OdbcCommand(strInsertSQL, cmd)
+                    Using rs As New System.Data.Odbc.OdbcCommand(strInsertSQL, cmd)
                     For p As Integer = 0 To insertValues.Count - 1
                         rs.Parameters.AddWithValue("@p" & p, insertValues(p))
                     Next
                     rs.ExecuteNonQuery()
+                    End Using
                     cmd.Close()
+                    End Using
             End Select
 
         Catch ex As Exception
