@@ -101,6 +101,7 @@ Partial Module Module_Main
                             DBcomm.ExecuteNonQuery()
                         Catch e As Exception
                             CollateMailData = DB_EXECUTE_ERR
+                            Connect.Close()
                             Exit Function
                         End Try
                         If Connect IsNot Nothing Then
@@ -126,6 +127,7 @@ Partial Module Module_Main
                             DBcomm2.ExecuteNonQuery()
                         Catch e As Exception
                             CollateMailData = DB_EXECUTE_ERR
+                            Connect.Close()
                             Exit Function
                         End Try
                         If Connect IsNot Nothing Then
@@ -206,6 +208,7 @@ Partial Module Module_Main
                                 DBcomm.ExecuteNonQuery()
                             Catch e As Exception
                                 CollateMailData = DB_EXECUTE_ERR
+                                Connect.Close()
                                 Exit Function
                             End Try
                             If Connect IsNot Nothing Then
@@ -231,6 +234,7 @@ Partial Module Module_Main
                                 DBcomm2.ExecuteNonQuery()
                             Catch e As Exception
                                 CollateMailData = DB_EXECUTE_ERR
+                                Connect.Close()
                                 Exit Function
                             End Try
                             If Connect IsNot Nothing Then
@@ -521,7 +525,7 @@ Partial Module Module_Main
                 ' when there is no ";".
                 If iPos2 >= 0 And iPos2 < intpos3 Then
                     getContentType = HeaderTxt.Substring(iPos, iPos2 - iPos).Trim
-                ElseIf iPos2 = -1 And intpos3 >= 0 Then
+                ElseIf intpos3 >= 0 And (iPos2 = -1 Or iPos2 > intpos3) Then
                     getContentType = HeaderTxt.Substring(iPos, intpos3 - iPos).Trim
                 ElseIf iPos2 >= 0 And intpos3 = -1 Then
                     getContentType = HeaderTxt.Substring(iPos, iPos2 - iPos).Trim
@@ -567,9 +571,9 @@ Partial Module Module_Main
                     strCh = HeaderTxtLow.Substring(iPos, iPos_3 - iPos).Trim
                 ElseIf iPos2 = -1 And iPos_3 = -1 Then
                     strCh = HeaderTxtLow.Substring(iPos).Trim
-                ElseIf iPos2 > iPos_3 Then
+                ElseIf iPos2 > iPos_3 And iPos_3 >= 0 Then
                     strCh = HeaderTxtLow.Substring(iPos, iPos_3 - iPos).Trim
-                ElseIf iPos2 < iPos_3 Then
+                ElseIf iPos2 < iPos_3 Or iPos_3 = -1 Then
                     strCh = HeaderTxtLow.Substring(iPos, iPos2 - iPos).Trim
                 Else
                     getCharset = ""
@@ -673,6 +677,7 @@ Partial Module Module_Main
             AttachFileName(0) = tmpHeader.Substring(iPos_p, iPos_n_etx(0) - iPos_p).Trim()
         Else
             AttachFileName(0) = tmpHeader.Substring(iPos_n, iPos_n_etx(0) - iPos_n).Trim()
+            iPos_p = iPos_n
         End If
 
         ' The +2 turns a miss into 1, so a result of 2 or more means "=?" was found.
@@ -686,7 +691,7 @@ Partial Module Module_Main
             strCharset = ""
         End If
 
-        If AttachFileName(0).ToLower.StartsWith("=?utf-8?q?=") AndAlso Not AttachFileName(0).EndsWith("?=" & vbCrLf) Then
+        If AttachFileName(0).ToLower.StartsWith("=?utf-8?q?=") AndAlso Not AttachFileName(0).EndsWith("?=" & vbCrLf) AndAlso tmpHeader.IndexOf("?=" & vbCrLf, iPos_n) >= 0 Then
             iPos_n_etx(0) = tmpHeader.IndexOf("?=" & vbCrLf, iPos_n) + 2
             AttachFileName(0) = tmpHeader.Substring(iPos_p, iPos_n_etx(0) - iPos_p).Trim()
             AttachFileName(0) = AttachFileName(0).Replace(vbCrLf, "")
@@ -848,8 +853,9 @@ Partial Module Module_Main
 
             If iPos >= 0 Then
                 iPos2 = HeaderTxt.IndexOf(";", iPos + 2)
+                If iPos2 = -1 Then iPos2 = HeaderTxt.IndexOf(vbCrLf, iPos + 2)
                 iPos = iPos + istart
-                If iPos > 0 Then
+                If iPos > 0 And iPos2 >= 0 Then
                     getDisposition = HeaderTxtLow.Substring(iPos, iPos2 - iPos).ToLower.Trim
                 ElseIf iPos2 = -1 And iPos < HeaderTxt.Length Then
                     getDisposition = HeaderTxtLow.Substring(iPos).ToLower.Trim
