@@ -54,6 +54,7 @@ Partial Module Module_Main
                 intStart = tmpHeader.IndexOf("=?", intWk + 2)
                 strFromArray(0) = tmpHeader.Substring(intStart, PosCR(0) - intStart).Trim
             Else
+                intStart = intWk
                 strFromArray(0) = tmpHeader.Substring(intWk, PosCR(0) - intWk).Trim
             End If
             ' If the value holds no "=?", IndexOf gives -1 and intCp is 1, so the charset becomes
@@ -187,7 +188,7 @@ Partial Module Module_Main
     '########################################################
     Public Function ConvertHeaderDate(ByRef strdate As String) As Date
         Try
-            Dim tmp1 As Short
+            Dim tmp1 As Double
             Dim DDas() As String
             ' Collapsing doubled spaces keeps the Split fields at fixed positions.
             strdate = Replace(Trim(strdate), "  ", " ")
@@ -208,12 +209,13 @@ Partial Module Module_Main
             'ファイルごとの時差を求める
             'hhmm+hhmm (-hhmm) (hhmm)
             If InStrRev(DDas(5), vbLf) Then
-                ' This converts to UTC+9: for "+0200", 9 - 200/100 = 7 hours are added. tmp1 is a
-                ' Short, so half-hour zones round: "+0530" gives 9 - 5.3 = 3.7, stored as 4.
-                tmp1 = 9 - CShort(Left(DDas(5), InStrRev(DDas(5), vbLf))) / 100
+                ' This converts to UTC+9: for "+0200", 9 - 2 = 7 hours are added. The minutes
+                ' count as sixtieths of an hour, so "+0530" gives 9 - 5.5 = 3.5.
+                tmp1 = CShort(Left(DDas(5), InStrRev(DDas(5), vbLf)))
             Else
-                tmp1 = 9 - CShort(DDas(5)) / 100
+                tmp1 = CShort(DDas(5))
             End If
+            tmp1 = 9 - (Fix(tmp1 / 100) + (tmp1 Mod 100) / 60)
 
             ConvertHeaderDate = Date.FromOADate(DayTime.ToOADate + (tmp1 / 24))
         Catch ex As Exception
@@ -232,10 +234,11 @@ Partial Module Module_Main
         Dim tmpMax As Short = tmpStr.Length
         ' The result runs from the first digit to the last. For example, "¥1,234円" gives "1,234"
         ' and then " 1234", because Str puts a leading space before non-negative numbers. A minus
-        ' sign before the first digit is dropped.
+        ' sign just before the first digit is kept.
         For i = 1 To tmpMax
             If IsNumeric(Mid(tmpStr, i, 1)) = True Then
                 x = i
+                If i > 1 AndAlso Mid(tmpStr, i - 1, 1) = "-" Then x = i - 1
                 Exit For
             End If
         Next
@@ -448,7 +451,7 @@ Partial Module Module_Main
             tmpFromTo = gt + 1
             gt = InStr(tmpFromTo, mailStr, vbCr)
             ' Moving gt one past the CR makes every line after the first keep its trailing CR,
-            ' while the first line never has one. getMailStr drops that last character when it
+            ' while the first line never has one. getMailStr drops that CR, if any, when it
             ' cuts values.
             If gt > 0 Then
                 gt = gt + 1
@@ -542,11 +545,11 @@ Partial Module Module_Main
                         ' underscores. For example, "Zip-Code" matches "Zip_Code" and "ID" matches
                         ' "_ID".
                         If GT = tmpStr Or "_" & GT = tmpStr Or Replace(GT, "-", "_") = tmpStr Then
-                            ' The value drops its last character, the CR that analysisMailStr
-                            ' leaves on the line.
+                            ' The value drops the trailing CR that analysisMailStr leaves on
+                            ' the line, if there is one.
                             i = mailNo(q)
                             '表型が1:メールの時手は主キーが一致すれば[:]以降を取得
-                            s = s0.Substring(Hst + 1, mailText(q).Length - Hst - 2)
+                            s = s0.Substring(Hst + 1).TrimEnd(ControlChars.Cr)
                             ' Types 201 and 203 always gather following lines; 200 and 202 only do
                             ' so when tmpSize is over 255. Any flag not listed, such as 50, keeps
                             ' just the first line.
@@ -647,7 +650,7 @@ Partial Module Module_Main
                     ElseIf tmpH = 1 Then
                         If s0.Substring(1, Hst - 1).TrimEnd = tmpStr Then
                             i = mailNo(q)
-                            s = s0.Substring(Hst + 1, mailText(q).Length - Hst - 2)
+                            s = s0.Substring(Hst + 1).TrimEnd(ControlChars.Cr)
                             Select Case dbFileTypeFlag
                                 Case Is = 30, 20, 21, 1, 0
                                     If tmpType = 201 Or tmpType = 203 Then 'テキスト型もしくは列数が少ないメモ型
