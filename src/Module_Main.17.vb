@@ -158,10 +158,12 @@ Partial Module Module_Main
 
                                 'メモの場合の処理
                                 If fieldMemoNo = ExcelNow Then
-                                    ' The memo takes tmpStr2 after the field name and one more
-                                    ' character. For example, with "Memo:" (5 characters) the text
-                                    ' starts at index 6.
-                                    fieldMemo = tmpStr2.Substring(ExcelField(ExcelNow).ExcelName.Length() + 1) 'メモの設定
+                                    ' The memo takes tmpStr2 after the field name and one following
+                                    ' space, if present. For example, with "Memo:" (5 characters) the
+                                    ' text starts at index 6 when a space follows.
+                                    Dim memoStart As Integer = ExcelField(ExcelNow).ExcelName.Length()
+                                    If tmpStr2.Length > memoStart AndAlso tmpStr2.Chars(memoStart) = " "c Then memoStart += 1
+                                    fieldMemo = tmpStr2.Substring(Math.Min(memoStart, tmpStr2.Length)) 'メモの設定
                                 End If
                                 ' Only the first matching DB field is filled per call. The caller
                                 ' resumes at ExcelNow + 1.
@@ -262,7 +264,7 @@ Partial Module Module_Main
         End If
 
         Dim conStr As String
-        Dim cnAddField As ADODB.Connection
+        Dim cnAddField As ADODB.Connection = Nothing
         Dim xCat As ADOX.Catalog
         Dim ADOXCol As ADOX.Column
 
@@ -277,8 +279,8 @@ Partial Module Module_Main
                 Dim AttribNul As Object = Nothing
                 For Each ADOXCol In .Tables(tmpTableName).Columns
                     ' AttribNul is Nothing, which compares as zero, so columns with no attribute
-                    ' flags set are skipped.
-                    If ADOXCol.Attributes = AttribNul Then
+                    ' flags set are skipped unless they are Unicode text columns.
+                    If ADOXCol.Attributes = AttribNul AndAlso Not (ADOXCol.Type = ADOX.DataTypeEnum.adVarWChar Or ADOXCol.Type = ADOX.DataTypeEnum.adLongVarWChar) Then
                         Continue For
                     End If
                     ' Only adVarWChar and adLongVarWChar columns carry this property. Other types
@@ -290,6 +292,8 @@ Partial Module Module_Main
                 Next
             End With
         Catch ex As Exception
+        Finally
+            If Not cnAddField Is Nothing AndAlso cnAddField.State = ADODB.ObjectStateEnum.adStateOpen Then cnAddField.Close()
         End Try
     End Sub
 #End Region
@@ -359,7 +363,7 @@ Partial Module Module_Main
     ''' </summary>
     Public Sub ForceUpdateLogDB()
         Dim strSQL As String
-        Dim conMail As OleDbConnection
+        Dim conMail As OleDbConnection = Nothing
         Dim cmMail As OleDbCommand
         Try
             conMail = New OleDbConnection(setEVLogConnectionString())
@@ -369,12 +373,14 @@ Partial Module Module_Main
             cmMail.ExecuteNonQuery()
             cmMail.Dispose()
         Catch ex As Exception
+        Finally
+            If Not conMail Is Nothing Then conMail.Close()
         End Try
     End Sub
 
     Public Sub UpdateLogDB()
         Dim strSQL As String
-        Dim conMail As OleDbConnection
+        Dim conMail As OleDbConnection = Nothing
         Dim cmMail As OleDbCommand
 
         Try
@@ -387,6 +393,8 @@ Partial Module Module_Main
                 cmMail.Dispose()
             End If
         Catch ex As Exception
+        Finally
+            If Not conMail Is Nothing Then conMail.Close()
         End Try
     End Sub
 #End Region

@@ -21,9 +21,20 @@ Namespace Global.ADODB
         adLockBatchOptimistic = 4
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Class Connection
         Public Property ConnectionString As String = ""
         Friend Connection As DbConnection
+
+        Public ReadOnly Property State As Integer
+            Get
+                Return If(Connection IsNot Nothing AndAlso Connection.State = ConnectionState.Open, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)
+            End Get
+        End Property
 
         Public Sub Open(Optional ByVal ConnectionString As String = Nothing)
             If ConnectionString IsNot Nothing Then Me.ConnectionString = ConnectionString
