@@ -209,7 +209,7 @@ Partial Module Module_Main
                 Return 103
             End If
 
-            For i = 1 To chkVal
+            For i = Math.Max(CLng(p1), 1L) To chkVal
                 lngMailNo = CInt(i)
 
                 FMailDel.lblInfo.Text = "メール受信処理中  " & CStr(lngMailNo) & "/" & chkVal
@@ -217,7 +217,7 @@ Partial Module Module_Main
                 CheckSubFlag = 0
 
                 ' Percent done, rounded by CInt; message 3 of 8 gives 37.5, shown as 38. The value
-                ' stays within 1 to 100 because i starts at 1.
+                ' stays within 1 to 100 because i is at least 1.
                 F_Calvibex.ProgressBar1.Value = CInt(CType(lngMailNo, Double) / CType(chkVal, Double) * 100)
 
 
@@ -320,7 +320,7 @@ Partial Module Module_Main
                     SendData("QUIT" & vbCrLf)
                     ReceiveData()
                     tcp.Close()
-                    Continue For
+                    Exit For
                 End If
 
                 ' Columns 7 and 8 repeat the number and size zero-padded so that text order
@@ -453,10 +453,8 @@ Partial Module Module_Main
                     ct = ct + 1
                 Loop While (buffresult.IndexOf(vbCrLf + "." + vbCrLf) + 1) <= 0 AndAlso recMessage <> ""
 
-                ' Unlike the plain path, the "+OK" status line stays at the start of tmpUidl here.
                 If buffresult.StartsWith("+OK") = True Then
-                    tmpUidl = buffresult
-
+                    tmpUidl = buffresult.Substring(buffresult.IndexOf(vbCrLf) + 1)
                     tmpUidl = Replace(tmpUidl, vbCrLf + "." + vbCrLf, vbCrLf)
 
                     ToDirNo = LastReadMsgNo(rid, tmpUidl)
@@ -514,7 +512,7 @@ Partial Module Module_Main
                 Return 103
             End If
 
-            For i = 1 To chkVal
+            For i = Math.Max(CLng(p1), 1L) To chkVal
                 lngMailNo = CInt(i)
 
                 Application.DoEvents()
@@ -620,7 +618,7 @@ Partial Module Module_Main
 
                     _sslstream.Close()
                     tcp.Close()              ' Close TCP connection
-                    Continue For
+                    Exit For
                 End If
 
                 Dim LVItem(9) As String
