@@ -615,11 +615,13 @@ Partial Module Module_Main
                             ' first size digit.
                             bLen = CInt(Val(Mid(_recMsg, Str(lngMailNo).Length + 5)))
                         Else
-                            SendData("QUIT" & vbCrLf)
+                            If lngMailNo = lngChkNum Then
+                                SendData("QUIT" & vbCrLf)
 
-                            '+OK応答
-                            ReceiveData()
-                            tmpClient.Close()
+                                '+OK応答
+                                ReceiveData()
+                                tmpClient.Close()
+                            End If
                             Continue For
                         End If
 
@@ -679,7 +681,13 @@ Partial Module Module_Main
                             Catch ex As Exception
                             End Try
 
-                        Loop Until strTmp.IndexOf(vbCrLf & "." & vbCrLf) + 1 > 0 OrElse _stream.CanRead = False
+                        Loop Until strTmp.IndexOf(vbCrLf & "." & vbCrLf) + 1 > 0 OrElse _stream.CanRead = False OrElse RecvLen <= 0
+
+                        If RecvLen <= 0 Then
+                            tmpClient.Close()
+                            getMail = 107 ' メールの受信データが読めませんでした。
+                            GoTo errexit
+                        End If
 
                         If _recMsg.StartsWith("-ERR") Then
                             SendData("QUIT" & vbCrLf)
@@ -903,6 +911,12 @@ Partial Module Module_Main
                 End Select
 
             Next lngBuff         'upd 0030
+
+            If tmpClient.Client IsNot Nothing AndAlso tmpClient.Connected Then
+                SendData("QUIT" & vbCrLf)
+                ReceiveData()
+                tmpClient.Close()
+            End If
 
             ' UIDs are saved only when UIDL was used and no message was counted as body-less. A
             ' single tmpLog entry keeps the stored position unchanged, so the next run starts from
@@ -1353,12 +1367,14 @@ Partial Module Module_Main
                             ' width of the message number.
                             bLen = CInt(Val(Mid(RecvStr, Str(lngMailNo).Length + 5)))
                         Else
-                            bytes = Encoding.UTF8.GetBytes("QUIT" & vbCrLf)
-                            _sslstream.Write(bytes)
-                            _sslstream.Flush()
-                            RecvStr = ReadMessage(_sslstream)
-                            _sslstream.Close()
-                            tmpClient.Close()
+                            If lngMailNo = lngChkNum Then
+                                bytes = Encoding.UTF8.GetBytes("QUIT" & vbCrLf)
+                                _sslstream.Write(bytes)
+                                _sslstream.Flush()
+                                RecvStr = ReadMessage(_sslstream)
+                                _sslstream.Close()
+                                tmpClient.Close()
+                            End If
                             Continue For
                         End If
 
@@ -1366,8 +1382,8 @@ Partial Module Module_Main
                         strBoundary = "--" & getBoundary()     'add 0030
                         ' getBoundary returning nothing leaves only the "--" prefix. Such messages
                         ' are read with a 2049-byte buffer, multipart ones with a 65537-byte
-                        ' buffer. Both loops stop on the CRLF "." CRLF terminator or when _stream
-                        ' can no longer be read.
+                        ' buffer. Both loops stop on the CRLF "." CRLF terminator, when _stream
+                        ' can no longer be read, or when a read returns nothing.
                         If strBoundary = "--" Then      'add 0030
 
                             tmpReadLine = 0
@@ -1431,7 +1447,7 @@ Partial Module Module_Main
                                 If strTmp.IndexOf(vbCrLf & "." & vbCrLf) + 1 > 0 Then
                                     Exit Do
                                 End If
-                            Loop While _stream.CanRead
+                            Loop While _stream.CanRead AndAlso RecvLen > 0
                         Else
                             tmpReadLine = 0
 
@@ -1492,7 +1508,13 @@ Partial Module Module_Main
                                 tmpReadLine = tmpReadLine + 1
 
                             Loop Until strTmp.IndexOf(vbCrLf & "." & vbCrLf) + 1 > 0 OrElse
-                                    _stream.CanRead = False
+                                    _stream.CanRead = False OrElse RecvLen <= 0
+                        End If
+                        If RecvLen <= 0 Then
+                            _sslstream.Close()
+                            tmpClient.Close()
+                            getMail = 107 ' メールの受信データが読めませんでした。
+                            GoTo errexit
                         End If
                         If RecvStr.StartsWith("-ERR") Then
                             bytes = Encoding.UTF8.GetBytes("QUIT" & vbCrLf)
@@ -1781,10 +1803,18 @@ Partial Module Module_Main
 
             Next iBuff
 
-            ' Unlike the non-SSL branch, only cancelFlag is tested here. A stop-button stop with
-            ' cancelFlag 0 still calls UidlCopy(rid, 0).
+            If tmpClient.Client IsNot Nothing AndAlso tmpClient.Connected Then
+                bytes = Encoding.UTF8.GetBytes("QUIT" & vbCrLf)
+                _sslstream.Write(bytes)
+                _sslstream.Flush()
+                RecvStr = ReadMessage(_sslstream)
+                _sslstream.Close()
+                tmpClient.Close()
+            End If
+
+            ' As in the non-SSL branch, both cancelFlag and StopFlag are tested here.
             If tmpLog = 0 AndAlso MsgReceiveFlag = 1 Then
-                If cancelFlag = 0 Then
+                If cancelFlag = 0 And StopFlag = 0 Then
                     UidlCopy(rid, 0)
                 Else
                     UidlCopy(rid, lngMailNo - 1)
