@@ -55,14 +55,14 @@ Partial Module Module_Main
                 ' Skips CRLF, "--", the boundary and the CRLF ending the delimiter line (2 + 2 + 2
                 ' = 6). Example: a 3-character boundary whose CRLF starts at 10 gives 10 + 3 + 6 =
                 ' 19, the first character of the part.
-                PartStart = InStr(RecvBufText, vbCrLf & "--" & strBoundary) + strBoundary.Length + 6
+                PartStart = InStr(PartStart, RecvBufText, vbCrLf & "--" & strBoundary) + strBoundary.Length + 6
                 Dim ContentTypeLocation As Integer       'content-typeの位置
                 Dim headerLocation As Integer           'headerの位置を調べる
 
                 headerLocation = InStr(PartStart, RecvBufLCase, vbCrLf & vbCrLf)
                 '
                 ' Content-Typeチェック(text/plain)
-                If headerLocation > InStr(PartStart, RecvBufLCase, "content-type: text/plain") Then
+                If InStr(PartStart, RecvBufLCase, "content-type: text/plain") > 0 And headerLocation > InStr(PartStart, RecvBufLCase, "content-type: text/plain") Then
                     ' +2 keeps the CRLF that precedes the next delimiter as the end of the body.
                     PartEnd = InStr(PartStart, RecvBufText, vbCrLf & "--" & strBoundary) + 2
                     RecvBufTextPart = Mid(RecvBufText, PartStart, PartEnd - PartStart)
@@ -88,7 +88,9 @@ Partial Module Module_Main
                     RecvBufTextPart = Mid(RecvBufText, PartStart, PartEnd - PartStart)
                     Exit Do
                 End If
-                PartStart = PartEnd + strBoundary.Length + 6
+                PartEnd = InStr(PartStart, RecvBufText, vbCrLf & "--" & strBoundary)
+                If PartEnd = 0 Then Exit Do
+                PartStart = PartEnd
             Loop
 
             ' The globals are reset and filled only when a part was found; otherwise they keep
@@ -173,7 +175,7 @@ Partial Module Module_Main
     ''' <summary>
     ''' Reads a reply from the plain stream into _recMsg, decoded as ISO-2022-JP (code page 50220).
     ''' Stops as soon as no further bytes are buffered locally; no line terminator is looked for.
-    ''' Always returns 0. A timeout or other exception leaves _recMsg unchanged.
+    ''' Always returns 0. A timeout or other exception leaves _recMsg empty.
     ''' </summary>
     Public Function ReceiveData() As Short
 
@@ -190,8 +192,8 @@ Partial Module Module_Main
 
             If _stream.CanRead Then
                 Do
-                    ' Read throws after 10 seconds without data; the catch below then leaves
-                    ' _recMsg as it was.
+                    ' Read throws after 10 seconds without data; the catch below then empties
+                    ' _recMsg.
                     _stream.ReadTimeout = 10000
                     byteDataLength = _stream.Read(byteData, 0, byteData.Length)
                     ' Zero bytes means the server closed the connection; _recMsg becomes empty.
@@ -211,6 +213,7 @@ Partial Module Module_Main
             _recMsg = recMsg
 
         Catch e As Exception
+            _recMsg = ""
         End Try
 
         ReceiveData = 0
@@ -409,7 +412,7 @@ Partial Module Module_Main
             ' Cuts at the last "." in the text, which is the terminator dot when the reply is
             ' complete.
             Dim dotPos As Integer = Tmp_Data.LastIndexOf(".")
-            Tmp_Data = Tmp_Data.Substring(0, dotPos)
+            If dotPos >= 0 Then Tmp_Data = Tmp_Data.Substring(0, dotPos)
             tmpHeader = Replace(Tmp_Data, vbCrLf & "." & vbCrLf, vbCrLf)
             '
             ' MAIL取得
@@ -421,6 +424,7 @@ Partial Module Module_Main
                 Dim recvByte(65536) As Byte
                 Dim length As Integer = -1
                 length = _stream.Read(recvByte, 0, recvByte.Length)
+                If length = 0 Then Exit Do
                 Dim readByte(length - 1) As Byte
                 Array.Copy(recvByte, readByte, length)
                 _recMsg = Text.Encoding.UTF8.GetString(readByte)
@@ -500,7 +504,7 @@ Partial Module Module_Main
                 If _recMsg = "" Then Exit Do
             Loop
             Dim dotPos As Integer = Tmp_Data.LastIndexOf(".")
-            Tmp_Data = Tmp_Data.Substring(0, dotPos)
+            If dotPos >= 0 Then Tmp_Data = Tmp_Data.Substring(0, dotPos)
             tmpHeader = Replace(Tmp_Data, vbCrLf & "." & vbCrLf, vbCrLf)
             '
             ' バウンダリー取得
@@ -520,6 +524,7 @@ Partial Module Module_Main
                     Dim recvByte(2048) As Byte
                     Dim length As Integer = -1
                     length = _sslstream.Read(recvByte, 0, recvByte.Length)
+                    If length = 0 Then Exit Do
                     Dim readByte(length - 1) As Byte
                     Array.Copy(recvByte, readByte, length)
                     _recMsg = Text.Encoding.UTF8.GetString(readByte)
@@ -544,7 +549,7 @@ Partial Module Module_Main
                     Tmp_Data = Text.Encoding.UTF8.GetString(retByte)
                     intCount = intCount + 1
                     If (Tmp_Data.IndexOf(vbCrLf & "." & vbCrLf) + 1) > 0 Then Exit Do
-                Loop Until _stream.CanRead = False
+                Loop Until _sslstream.CanRead = False
             Else
                 '
                 ' マルチパートの場合
@@ -560,6 +565,7 @@ Partial Module Module_Main
                     Dim recvByte(65536) As Byte
                     Dim length As Integer = -1
                     length = _sslstream.Read(recvByte, 0, recvByte.Length)
+                    If length = 0 Then Exit Do
                     Dim readByte(length - 1) As Byte
                     Array.Copy(recvByte, readByte, length)
                     _recMsg = Text.Encoding.UTF8.GetString(readByte)
@@ -583,7 +589,7 @@ Partial Module Module_Main
                     Tmp_Data = Text.Encoding.UTF8.GetString(retByte)
                     intCount = intCount + 1
                     If (Tmp_Data.IndexOf(vbCrLf & "." & vbCrLf) + 1) > 0 Then Exit Do
-                Loop Until _stream.CanRead = False
+                Loop Until _sslstream.CanRead = False
 
             End If
             If _recMsg.StartsWith("-ERR") Then
@@ -674,7 +680,7 @@ Partial Module Module_Main
                 ' 
                 SendData("QUIT" & vbCrLf)
                 ReceiveData()
-                ts.Close()
+                _stream.Close()
             Else
 
                 Dim SendMsg As Byte() = Text.Encoding.UTF8.GetBytes("QUIT" & vbCrLf)
