@@ -226,6 +226,15 @@ Public Class PartOption2
         sr.Close()
 
         Dim w As Integer = Message.IndexOf(vbCrLf + vbCrLf, 0)
+        If w < 0 Then
+            ' 受信と同じく、LFだけ・CRだけの改行はCRLFにする
+            Message = If(Message.Contains(vbLf & vbLf), Message.Replace(vbLf, vbCrLf), Message.Replace(vbCr, vbCrLf))
+            w = Message.IndexOf(vbCrLf + vbCrLf, 0)
+        End If
+        If w < 0 Then
+            MessageBox.Show("eml形式のファイルを選択してください。", _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Hand)
+            Exit Sub
+        End If
 
         ' The header is everything before the first blank line.
         tmpHeader = Message.Substring(0, w)
