@@ -23,7 +23,7 @@ Module pelvera
     ''' Removes every Chr(0) in the string, not only a trailing one.
     ''' </summary>
     Function StripTerminator(ByVal strString As String) As String
-        If CShort(InStr(strString, Chr(0))) > 0 Then
+        If InStr(strString, Chr(0)) > 0 Then
             StripTerminator = Replace(strString, Chr(0), "")
         Else
             StripTerminator = strString
