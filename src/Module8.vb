@@ -1194,8 +1194,9 @@ Base64_Pass:
 
     ''' <summary>
     ''' Writes column names as the first line, then one line per row, comma-separated with CRLF
-    ''' endings. Values use their default string form with no quoting, and DBNull becomes empty. The
-    ''' file is overwritten in Shift-JIS, so characters it cannot represent are replaced.
+    ''' endings. Values use their default string form, quoted when they hold a comma, quote or line
+    ''' break, and DBNull becomes empty. The file is overwritten in Shift-JIS, so characters it
+    ''' cannot represent are replaced.
     ''' </summary>
     Public Sub ExportCSV(ByVal DataSource As System.Data.DataSet,
    ByVal DataMember As String, ByVal DataTarget As String)
@@ -1220,7 +1221,7 @@ Base64_Pass:
         'データ行の出力
         For ix = 0 To objDt.Rows.Count - 1
             For iy = 0 To objDt.Columns.Count - 1
-                objSb.Append(objDt.Rows(ix).Item(iy))
+                objSb.Append(CsvValue(objDt.Rows(ix).Item(iy).ToString()))
                 If iy < objDt.Columns.Count - 1 Then
                     objSb.Append(",")
                 End If
@@ -1229,9 +1230,10 @@ Base64_Pass:
         Next ix
         ' The whole text is built before the file is opened, so a failure while building leaves
         ' any existing file untouched.
+        Dim newfile As System.IO.StreamWriter = Nothing
         Try
             ' 出力するCSVファイル作成
-            Dim newfile As New System.IO.StreamWriter(DataTarget, False,
+            newfile = New System.IO.StreamWriter(DataTarget, False,
                     System.Text.Encoding.GetEncoding("shift-jis"))
 
             newfile.Write(objSb.ToString())
@@ -1239,6 +1241,8 @@ Base64_Pass:
             newfile.Close()
         Catch ex As Exception
             Throw ex
+        Finally
+            If newfile IsNot Nothing Then newfile.Close()
         End Try
     End Sub
 
