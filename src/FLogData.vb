@@ -43,6 +43,8 @@ Friend Class FLogData
 			ColumnsWidthControl()
 			
 		Catch ex As Exception
+		Finally
+			objectCnn.Close()
 		End Try
 	End Sub
 	
