@@ -69,6 +69,7 @@ Partial Friend Class FRegist
 
             cn.Close()
         Catch ex As Exception
+            MessageBox.Show("テーブル間リンクフィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Closing again here is harmless after the Close above, and it also releases the
             ' connection when the query fails.

@@ -746,7 +746,7 @@ Partial Friend Class FRegist
             objCommand = New OleDbCommand
         End If
 
-        ' Any failure in this block is swallowed without a message, for example a missing table or
+        ' Any failure in this block is shown in a message, for example a missing table or
         ' a connection that cannot open. If it happens before the list is cleared, the old items
         ' remain; after that point the list may be empty or partly filled.
         Try
@@ -784,6 +784,7 @@ Partial Friend Class FRegist
 
             objConnection.Close()
         Catch ex As Exception
+            MessageBox.Show("テーブル間リンクフィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Closing a connection that is already closed does nothing, so this is harmless after
             ' the Close inside the Try. It also closes the connection on the error path.

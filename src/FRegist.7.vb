@@ -62,7 +62,7 @@ Partial Friend Class FRegist
             cmd = New OleDbCommand()
         End If
 
-        ' Errors are caught without a message, so a failed open or query just shows the drop-down
+        ' Errors are shown in a message, and a failed open or query then shows the drop-down
         ' with what it already held.
         Try
             'コマンドオブジェクトの作成
@@ -104,6 +104,7 @@ Partial Friend Class FRegist
             ' connection does nothing, and that block also covers the error path.
             cn.Close()
         Catch ex As Exception
+            MessageBox.Show("テーブル間リンクフィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             'Nothingでない場合のみCloseする 
             If cn IsNot Nothing Then cn.Close()
@@ -161,6 +162,7 @@ Partial Friend Class FRegist
             rdr.Close()
             cn.Close()
         Catch ex As Exception
+            MessageBox.Show("テーブル間リンクフィールド取得の際にエラーが発生しました。" & vbCrLf & ex.Message, _AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             'Nothingでない場合のみCloseする 
             If cn IsNot Nothing Then cn.Close()
