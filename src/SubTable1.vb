@@ -951,7 +951,7 @@ h_getFieldName1:
                             SqlStr2 = SqlStr2 & "," & mainLinkVal
                             actVal = "INSERT INTO " & SubTable1Name & " (" & SqlStr & ") VALUES (" & SqlStr2 & ")"
 
-                            Dim myCn As New OleDbConnection(setConnectionString)
+                            Using myCn As New OleDbConnection(setConnectionString)
                             Dim myCmd As New OleDbCommand(actVal, myCn)
                             For Each v As Object In sqlVals
                                 myCmd.Parameters.AddWithValue("?", v)
@@ -980,6 +980,7 @@ h_getFieldName1:
                                 End Try
                             End If
                             myCn.Close()
+                            End Using
                             addSubNewData = 0
 
                         Case 40, 50
@@ -988,7 +989,7 @@ h_getFieldName1:
                             SqlStr2 = SqlStr2 & "," & mainLinkVal
                             actVal = "INSERT INTO " & SubTable1Name & " (" & SqlStr & ") VALUES (" & SqlStr2 & ")"
 
-                            Dim myCn As New OdbcConnection(setConnectionString)
+                            Using myCn As New OdbcConnection(setConnectionString)
                             Dim myCmd As New OdbcCommand(actVal, myCn)
                             For Each v As Object In sqlVals
                                 myCmd.Parameters.AddWithValue("?", v)
@@ -1014,6 +1015,7 @@ h_getFieldName1:
                                 End Try
                             End If
                             myCn.Close()
+                            End Using
                             addSubNewData = 0
 
                         ' Other flag values build the lists but insert nothing.

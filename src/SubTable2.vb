@@ -1300,6 +1300,7 @@ ptr:
                             sql = "INSERT INTO " & SubTable2Name & " (" & flds & ") VALUES (" & vals & ")"
                             ' データベースをオープン
                             myCN1 = New OleDb.OleDbConnection(setConnectionString())
+                            Using myCN1
                             myCN1.Open()
 
 
@@ -1313,6 +1314,7 @@ ptr:
                             myCmd1.ExecuteNonQuery()
                             ' 閉じる
                             myCN1.Close()
+                            End Using
                         Case Is = 40, 50
                             '項目追加
                             flds = flds & "," & Trim(subTable1LinkName)
@@ -1321,6 +1323,7 @@ ptr:
                             sql = "INSERT INTO " & SubTable2Name & " (" & flds & ") VALUES (" & vals & ")"
                             ' データベースをオープン
                             myCn2 = New System.Data.Odbc.OdbcConnection(setConnectionString())
+                            Using myCn2
                             myCn2.Open()
                             ' コマンドオブジェクトを生成
                             myCmd2 = New System.Data.Odbc.OdbcCommand(sql, myCn2)
@@ -1332,6 +1335,7 @@ ptr:
                             myCmd2.ExecuteNonQuery()
                             ' 閉じる
                             myCn2.Close()
+                            End Using
                     End Select
                 Catch ex As Exception
 
