@@ -27,6 +27,7 @@ Partial Module Module_Main
         ' Rules are read from the Access file named by defNbitFile through the ACE 12.0 provider.
         Conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Trim(defNbitFile)
         Conn.Open()
+        Try
         Comm = New OleDbCommand()
         Comm.Connection = Conn
         JComm = New OleDbCommand("SELECT COUNT(*) FROM ConnectRule WHERE Validity=True", Conn)
@@ -915,9 +916,11 @@ Partial Module Module_Main
 
         ' This runs once after the loop, also when an error or a cancel leaves it early.
         setRASInterval()
+        Finally
         If Not (Conn Is Nothing) Then
             Conn.Close()
         End If
+        End Try
 
     End Sub
 
