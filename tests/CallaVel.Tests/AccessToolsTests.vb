@@ -125,10 +125,12 @@ Public Class AccessToolsTests
         Assert.Equal({"ファイル名を指定してください。", "テーブル名が指定されていません", "追加するフィールド名が指定されていません"}, Ui.Boxes.Skip(1))
     End Sub
 
-    <Fact>
-    Public Sub FieldsAreMadeFromTheLabelsOfASampleMail()
+    <Theory>
+    <InlineData(vbCrLf)>
+    <InlineData(vbLf)>
+    Public Sub FieldsAreMadeFromTheLabelsOfASampleMail(ByVal lineEnd As String)
         Dim eml = Path.Combine(Path.GetTempPath(), "outdb-sample.eml")
-        File.WriteAllText(eml, String.Join(vbCrLf, "From: a@example.com", "Subject: order", "Content-Type: text/plain; charset=us-ascii", "",
+        File.WriteAllText(eml, String.Join(lineEnd, "From: a@example.com", "Subject: order", "Content-Type: text/plain; charset=us-ascii", "",
                                            "Name: Taro", "E-Mail: taro@example.com", "no label here", ""))
         Ui.OnModal(Sub(f)
                     Ui.Click(f, "OpenFileDialog_OpenButton")
@@ -144,5 +146,31 @@ Public Class AccessToolsTests
         Ui.Run(Sub() Ui.Click(main, "mnuAddField"))
         Assert.Equal("データベースにフィールドを追加しました。", Ui.Boxes.Last())
         Assert.Equal({"x|202|10", "Name|202|255", "E_Mail|202|255"}, Schema("A").Rows.Cast(Of DataRow).Select(Function(r) r("ColumnName") & "|" & r("ProviderType") & "|" & r("ColumnSize")))
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatExistsIsNotMadeAgainNorOpenedForSettings()
+        Ui.OnModal(Sub(f)
+                    Ui.Ctl(Of Control)(f, "AccessFileName").Text = Target
+                    Ui.Ctl(Of TextBox)(f, "AccessTableName").Text = "Orders"
+                    Ui.Click(f, "MakeAccessFile")
+                    Ui.Click(f, "AccessMakeCancel")
+                End Sub)
+        Ui.Answer(DialogResult.OK)
+        Ui.Run(Sub() Ui.Click(main, "mnuAccdbFile"))
+        Assert.Equal({"Accessファイル作成時にエラーが発生しました"}, Ui.Boxes.Skip(1))
+        Assert.Equal({"A"}, Names(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub AddingATableWithoutAFileIsReported()
+        Ui.OnModal(Sub(f)
+                    Ui.Ctl(Of ComboBox)(f, "AccessTable").Text = "B"
+                    Ui.Click(f, "AddTable")
+                    Ui.Click(f, "Command_Ok")
+                End Sub)
+        Ui.Answer(DialogResult.OK)
+        Ui.Run(Sub() Ui.Click(main, "mnuAccdbSet"))
+        Assert.Equal({"テーブル作成でエラーが発生しました"}, Ui.Boxes.Skip(1))
     End Sub
 End Class

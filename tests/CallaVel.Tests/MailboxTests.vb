@@ -59,6 +59,20 @@ Namespace Receive
             Assert.Contains(logged, File.ReadAllLines(Path.Combine(Box, "..", "..", "dovecot.log")).Last(Function(l) l.Contains("Login: user=<alice>")))
         End Sub
 
+        ' A rule that reads new mail only lists the mails that no receive has read yet.
+        <Theory>
+        <InlineData(0)>
+        <InlineData(1)>
+        Public Sub TheListOfANewMailOnlyRuleLeavesOutTheMailsRead(ByVal ssl As Integer)
+            Prepare(2, "NewMsgOnly", 1, "POPSSL", ssl, "POP3Port", If(ssl = 1, "995", Port), "Pop3Server", If(ssl = 1, "localhost", "127.0.0.1"))
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Put(Nothing, Mail("m3", "Name: 名前3"))
+            Dim list = ""
+            Maintain(Sub(d) list = Listed(d))
+            Assert.Equal("3,Taro <taro@example.com>,m3", String.Join(",", list.Split(","c).Take(3)))
+            Assert.DoesNotContain("|", list)
+        End Sub
+
         <Theory>
         <InlineData(0)>
         <InlineData(1)>

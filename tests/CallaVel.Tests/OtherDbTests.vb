@@ -238,4 +238,29 @@ Public Class OtherDbTests
         Done()
         Assert.Equal({3, 2}, shown)
     End Sub
+
+    ' A workbook's table that is no sheet (a named range, its name without "$") is left out of the rule editor's table list.
+    <Fact>
+    Public Sub TheTableListOfAWorkbookLeavesOutANameThatIsNoSheet()
+        Setup(11)
+        Q("CREATE TABLE named (x VARCHAR(255))")
+        Dim listed As String() = Nothing
+        Ui.OnModal(Guard(Sub(list)
+                             Ui.OnModal(Guard(Sub(f)
+                                                  Ui.Ctl(Of TabControl)(f, "SSTab1").SelectedIndex = 2
+                                                  Ui.Ctl(Of ComboBox)(f, "DatabaseType").SelectedItem = "Excel2007-2016(*.xls*)"
+                                                  Ui.Ctl(Of Control)(f, "defFileName").Text = CStr(Conn()(1))
+                                                  Dim b = Ui.Ctl(Of ComboBox)(f, "defTableName")
+                                                  b.DroppedDown = True
+                                                  b.DroppedDown = False
+                                                  listed = b.Items.Cast(Of String).OrderBy(Function(x) x).ToArray()
+                                                  Ui.Click(f, "CancelButton_Renamed")
+                                              End Sub))
+                             Ui.Click(list, "NewRuleButton")
+                             Ui.Click(list, "CloseButton")
+                         End Sub))
+        Ui.Run(Sub() Ui.Click(main, "mnuServer"))
+        Done()
+        Assert.Equal({"c", "t"}, listed)
+    End Sub
 End Class

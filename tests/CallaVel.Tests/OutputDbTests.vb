@@ -130,6 +130,17 @@ Public Class OutputDbTests
     End Sub
 
     <Fact>
+    Public Sub ValuesWithCommasOrQuotesAreQuotedInTheCsv()
+        Dim csv = Path.Combine(Path.GetTempPath(), "outdb.csv")
+        File.Delete(csv)
+        OutDb.Sql(Target, "UPDATE Orders SET Name = 'Yamada, Taro' WHERE ID = 2", "UPDATE Orders SET Name = 'say ""hi""' WHERE ID = 3")
+        Ui.OnModal(OutDb.Choose(csv))
+        Ui.Answer(DialogResult.OK)
+        Open("", Sub(m) Ui.Click(m, "CsvExport"))
+        Assert.Equal("2,""Yamada, Taro"",False|3,""say """"hi"""""",True", String.Join("|", File.ReadAllLines(csv, Encoding.GetEncoding(932)).Skip(2).Take(2)))
+    End Sub
+
+    <Fact>
     Public Sub SpacesAreTrimmedFromTheField()
         Ui.Answer(DialogResult.OK)
         Open("Name", Sub(m) Ui.Click(m, "DataTrim"))

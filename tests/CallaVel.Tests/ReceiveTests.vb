@@ -115,6 +115,8 @@ Namespace Receive
         <InlineData(14, "Name－山田")>
         <InlineData(15, "［Name］山田")>
         <InlineData(21, "【Name】 山田")>
+        <InlineData(1, "  Name: 山田")>
+        <InlineData(5, "  [Name]山田")>
         Public Sub EachSeparatorSplitsLabelAndValue(ByVal separator As Integer, ByVal line As String)
             Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50), Qty LONG)")
             Put(Nothing, Mail("s", "Qty 9" & vbLf & line))
@@ -178,13 +180,15 @@ Namespace Receive
             Assert.Equal(marked, Rows(Target, "SELECT * FROM T"))
         End Sub
 
-        <Fact>
-        Public Sub HeaderPickOutKeepsAddressesAndJapanTime()
+        <Theory>
+        <InlineData("+0000", "19:00:00")>
+        <InlineData("+0530", "13:30:00")>
+        Public Sub HeaderPickOutKeepsAddressesAndJapanTime(ByVal zone As String, ByVal time As String)
             Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, [From] VARCHAR(255), [Date] DATETIME, Name VARCHAR(50))")
-            Put(Nothing, Mail("s", "Name: 山田").Replace("+0900", "+0000"))
+            Put(Nothing, Mail("s", "Name: 山田").Replace("+0900", zone))
             Rule("HeaderPickOut", 1)
             Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
-            Assert.Equal("1,taro@example.com,2024/03/05 19:00:00,山田", Rows(Target, "SELECT * FROM T"))
+            Assert.Equal("1,taro@example.com,2024/03/05 " & time & ",山田", Rows(Target, "SELECT * FROM T"))
         End Sub
 
         <Fact>
@@ -325,6 +329,48 @@ Namespace Receive
         End Sub
 
         <Fact>
+        Public Sub AmountsKeepTheirSignAndAnUnreadableAmountFailsTheMail()
+            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), Price CURRENCY)")
+            Put(Nothing, Mail("注文1", "Price: -1,500"), Mail("注文2", "Price: 未定"))
+            Rule()
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Equal("注文1,-1500|注文2,", Rows(Target, "SELECT Subject, Price FROM T"))
+            Assert.Equal("-103,注文2", Rows(LogFile, "SELECT ErrorCode, subject FROM errorLog"))
+        End Sub
+
+        ''' <summary>A POP3 server on a free port of this machine holding one mail, which closes the connection in the middle of sending it.</summary>
+        Private Shared Function ServerClosingInARetr() As Integer
+            Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            listener.Start()
+            Task.Run(Sub()
+                         Using client = listener.AcceptTcpClient(), s = client.GetStream(), r As New StreamReader(s, Encoding.ASCII), w As New StreamWriter(s, Encoding.ASCII) With {.AutoFlush = True, .NewLine = vbCrLf}
+                             w.WriteLine("+OK ready")
+                             Do
+                                 Dim command = r.ReadLine()
+                                 If command Is Nothing Then Exit Do
+                                 Select Case command.Split(" "c)(0)
+                                     Case "STAT", "LIST" : w.WriteLine("+OK 1 100")
+                                     Case "TOP" : w.Write("+OK" & vbCrLf & Mail("注文1", "").Replace(vbLf & vbLf & vbLf, vbLf & vbLf).Replace(vbLf, vbCrLf) & "." & vbCrLf)
+                                     Case "RETR" : w.Write("+OK" & vbCrLf & "From: taro@example.com" & vbCrLf) : Exit Do
+                                     Case Else : w.WriteLine("+OK")
+                                 End Select
+                             Loop
+                         End Using
+                         listener.Stop()
+                     End Sub)
+            Return CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        End Function
+
+        <Fact>
+        Public Sub AServerThatClosesInTheMiddleOfAMailEndsTheReceive()
+            Dim main = Setup(Orders)
+            Rule("POP3Port", ServerClosingInARetr())
+            Assert.True(Task.Run(Sub() Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))).Wait(60000))
+            Assert.Equal("メールの取得に失敗しました。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=2"))
+            Assert.Equal("", Rows(Target, "SELECT * FROM T"))
+        End Sub
+
+        <Fact>
         Public Sub AMissingTargetFileStopsTheRuleWithAMessageAndTheTimerWaits()
             Dim main = Setup(Orders)
             Put(Nothing, Mail("注文1", "Name: 山田"))
@@ -351,12 +397,15 @@ Namespace Receive
             main.GetType().GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, {main.Timer1, EventArgs.Empty})
         End Sub
 
-        <Fact>
-        Public Sub CancelStopsTheRunningReceiveAndTheRulesAfterIt()
+        <Theory>
+        <InlineData(0)>
+        <InlineData(1)>
+        Public Sub CancelStopsTheRunningReceiveAndTheRulesAfterIt(ByVal ssl As Integer)
             Dim main = Setup(Orders)
             Put(Nothing, Mail("注文1", "Name: 山田"), Mail("注文2", "Name: 佐藤"), Mail("注文3", "Name: 鈴木"))
-            Rule("NewMsgOnly", 1)
-            Rule("SettingName", "受信2")
+            Dim server As Object() = {"POPSSL", ssl, "POP3Port", If(ssl = 1, "995", Port), "Pop3Server", If(ssl = 1, "localhost", "127.0.0.1")}
+            Rule(server.Concat({"NewMsgOnly", 1}).ToArray())
+            Rule(server.Concat({"SettingName", "受信2"}).ToArray())
             Dim cancel As EventHandler = Sub(o, e) If main.lblState.Text.EndsWith("2/3") Then main.BeginInvoke(Sub() Ui.Click(main, "ToolStripButton2"))
             Ui.Answer(DialogResult.OK)
             Ui.Run(Sub()
@@ -436,13 +485,15 @@ Namespace Receive
                    End Sub)
         End Sub
 
-        <Fact>
-        Public Sub AutoStartReceivesOnceWithoutAWindowAndEnds()
+        <Theory>
+        <InlineData("--auto")>
+        <InlineData("--auto x")>
+        Public Sub AutoStartReceivesOnceWithoutAWindowAndEnds(ByVal args As String)
             Setup(Orders)
             Put(Nothing, Mail("注文1", "Name: 山田"), Mail("注文2", "Name: 佐藤"))
             Rule()
             App.Close()
-            Using p = Process.Start(New ProcessStartInfo("mono", "CallaVel.exe --auto") With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+            Using p = Process.Start(New ProcessStartInfo("mono", "CallaVel.exe " & args) With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
                 Assert.True(p.WaitForExit(120000))
             End Using
             Assert.Equal("注文1|注文2", Rows(Target, "SELECT Subject FROM T"))
@@ -465,6 +516,17 @@ Namespace Receive
             Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
             Assert.Equal("注文1|注文2|注文3", Rows(Target, "SELECT Subject FROM T ORDER BY Subject"))
             Assert.Equal({"1.eml", "2.eml"}, Directory.GetFiles(dir).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        End Sub
+
+        <Fact>
+        Public Sub AKeyOnTheFirstLineOfAnEmlKeepsItsLastCharacter()
+            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Return_Path VARCHAR(255), Name VARCHAR(50))")
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            File.WriteAllText(Path.Combine(dir, "1.eml"), ("Return-Path: <taro@example.com>" & vbLf & Mail("s", "Name: 山田")).Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir)
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("1,<taro@example.com>,山田", Rows(Target, "SELECT * FROM T"))
         End Sub
 
         <Fact>

@@ -304,6 +304,22 @@ Public Class RulesTests
         Assert.Equal({"False/0", "True/0", "False/-1"}, Saved().Select(Function(r) r("Validity").ToString() & "/" & r("SettingState").ToString()))
     End Sub
 
+    <Fact>
+    Public Sub ACheckPassingA不可RuleKeepsIt無効AfterAReload()
+        Dim main = Setup()
+        AddRule(main, "C")
+        Sql(Path.Combine(App.UserData, "bppRule.nbs"), "UPDATE ConnectRule SET SettingState = -1 WHERE SettingName = 'C'")
+        Ui.Answer(DialogResult.OK)
+        Dim checkedList As String() = Nothing, reloaded As String() = Nothing
+        InList(main, Sub(cl)
+                         Ui.Click(cl, "CheckValid")
+                         checkedList = Shown(cl)
+                     End Sub)
+        InList(main, Sub(cl) reloaded = Shown(cl))
+        Assert.Equal({"C/emlファイル/無効"}, checkedList)
+        Assert.Equal({"C/emlファイル/無効"}, reloaded)
+    End Sub
+
     Private Shared Sub TypePop3(ByVal f As Form, ByVal password As String)
         Ui.Ctl(Of RadioButton)(f, "Method1").Checked = True
         Ui.Ctl(Of TextBox)(f, "POP3Server").Text = "127.0.0.1"
@@ -374,6 +390,37 @@ Public Class RulesTests
             Assert.Contains("Error notification Test Mail", smtp.ReceivedEmail(0).Data)
             Assert.Equal("admin@example.com", smtp.ReceivedEmail(0).ToAddresses(0).Address)
         End Using
+    End Sub
+
+    <Theory>
+    <InlineData("SendTest_Button")>
+    <InlineData("TestButton")>
+    Public Sub TheTestButtonsRefuseAPortThatIsNoNumber(ByVal button As String)
+        Dim main = Setup()
+        Ui.OnModal(Sub(f)
+                       TypePop3(f, "secret")
+                       Ui.Ctl(Of TextBox)(f, "POP3Port").Text = ""
+                       Ui.Ctl(Of CheckBox)(f, "SendErrorMail").Checked = True
+                       Ui.Ctl(Of TextBox)(f, "FromAddress").Text = "calla@example.com"
+                       Ui.Ctl(Of TextBox)(f, "ToAddress").Text = "admin@example.com"
+                       Ui.Ctl(Of TextBox)(f, "SMTPServer").Text = "127.0.0.1"
+                       Ui.Ctl(Of TextBox)(f, "SMTPPort").Text = "587x"
+                       Tap(f, button)
+                       Tap(f, "CancelButton_Renamed")
+                   End Sub)
+        Ui.Answer(DialogResult.OK)
+        InList(main, Sub(cl) Ui.Click(cl, "NewRuleButton"))
+        Assert.Equal("ポート番号を正しく入力してください。", Ui.Boxes(2))
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptySmtpPortIsSavedAs25()
+        Dim main = Setup()
+        AddRule(main, "受注", Sub(f)
+                                Ui.Ctl(Of CheckBox)(f, "SendErrorMail").Checked = True
+                                Ui.Ctl(Of TextBox)(f, "SMTPPort").Text = ""
+                            End Sub)
+        Assert.Equal("25", Saved().Single()("SMTPPort").ToString())
     End Sub
 
     <Fact>

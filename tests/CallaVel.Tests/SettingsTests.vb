@@ -67,6 +67,31 @@ Public Class SettingsTests
         App.Close()
     End Sub
 
+    ' システムファイル選択 of the shared files, up to the restart: they are made from the program's own when none are
+    ' shared yet; where the shared folder can't be made, the error is shown and the per-user files stay in use.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub TheSharedFilesAreMadeOrThePerUserFilesKept(ByVal blocked As Boolean)
+        Main()
+        Directory.CreateDirectory(Path.GetDirectoryName(App.SharedData))
+        If blocked Then File.WriteAllText(App.SharedData, "")
+        Try
+            Ui.OnModal(Sub(f)
+                           Ui.Ctl(Of RadioButton)(f, "RadioButton2").Checked = True
+                           Ui.Click(f, "Setting_Button")
+                           If f.Visible Then Ui.Click(f, "Cancel_Button")
+                       End Sub)
+            Ui.Answer(DialogResult.OK)
+            Ui.Run(Sub() CallaVel.My.MyProject.Forms.DialogMode.ShowDialog())
+            Assert.Equal(If(blocked, 0S, 1S), ClassRegistry.getSysFileType())
+            Assert.Equal(Not blocked, File.Exists(Path.Combine(App.SharedData, "bppLog.nbs")))
+            Assert.Equal(Path.Combine(If(blocked, App.UserData, App.SharedData), "bppRule.nbs"), Path.GetFullPath(defNbitFile.Replace("\", "/")))
+        Finally
+            If blocked Then File.Delete(App.SharedData)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' In a child runner, the nth program (RESTART_CHILD = n): runs the program as its Sub Main does (the
     ''' program is then the entry assembly, so Application.Restart starts this runner again as n + 1), lists
