@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Microsoft.Win32
 
-' Issue 10: the start-up licence flow and the 登録, その他 and ファイル > 終了 menus, for a new user, a user
+' The start-up licence flow and the 登録, その他 and ファイル > 終了 menus, for a new user, a user
 ' in the trial and one after it. A key is only ever tried to be refused. What ends with `End` runs in a
 ' child process: this runner on the same test, which then takes the child's part.
 Public Class LicenceTests

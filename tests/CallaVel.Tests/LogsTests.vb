@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Text
 Imports Mono.Data.Sqlite
 
-' Issue 6, jobs 1-3 and 5: the three log windows opened from the main form's ファイル menu, and the purge
+' The three log windows opened from the main form's ファイル menu, and the purge
 ' at every start. Logs are written by the program's own log writers; the purge's dates are then set in
 ' the stand-in's storage (SQLite, dates as 'yyyy/MM/dd HH:mm:ss' text).
 Public Class LogsTests

@@ -1,6 +1,6 @@
 Imports System.IO
 
-' Issue 6, jobs 4, 6 and 7: the 設定 menu's ログ削除ルール設定, 接続設定 and システムファイル選択.
+' The 設定 menu's ログ削除ルール設定, 接続設定 and システムファイル選択.
 Public Class SettingsTests
     ''' <summary>A new user with the main form open; the schedule globals as a new process has them.</summary>
     Private Shared Function Main() As CallaVel.F_Calvibex
@@ -130,7 +130,7 @@ Public Class SettingsTests
         Environment.Exit(0)
     End Sub
 
-    ' Issue 15: per-user -> shared -> per-user from the running program: each program ends and the restarted one opens,
+    ' Per-user -> shared -> per-user from the running program: each program ends and the restarted one opens,
     ' without the "already running" box, on the files chosen, whose rules it lists.
     <Fact>
     Public Sub SwitchingTheSystemFilesRestartsTheProgramOnThem()
