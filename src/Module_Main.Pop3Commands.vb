@@ -509,7 +509,7 @@ Partial Module Module_Main
             '
             ' バウンダリー取得
             '
-            strBoundary = "--" & Module8.getBoundary()
+            strBoundary = "--" & MailCoding.getBoundary()
             If strBoundary = "--" Then
                 '
                 ' マルチパート以外の場合

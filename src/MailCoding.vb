@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Text
 
-Module Module8
+Module MailCoding
     Private Const Base64Chars As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyz0123456789+/"
     Private Const Decode16Chars As String = "0123456789ABCDEF"
     ''' <summary>
