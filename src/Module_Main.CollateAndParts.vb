@@ -50,7 +50,7 @@ Partial Module Module_Main
             ' elements throws, and the outer Catch turns that into DB_UNKNOWN.
             If CollateFldName = MarkFldName Then
                 Select Case dbFileTypeFlag
-                    Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL, 20, 21
+                    Case MSACCESS_2000, MSACCESS, 20, 21
                         sqlText = "UPDATE [" & (Trim(tableName)) & "] SET [" &
                             MarkFldName & "]=? WHERE [" &
                             CollateFldName & "]=?"
@@ -70,7 +70,7 @@ Partial Module Module_Main
                         sqlParams = New String() {TmpCollateMembers(0).Trim, TmpCollateMembers(1).Trim}
                         q = q + 1
 
-                    Case MSACCESS_2007, EXCEL_2007
+                    Case EXCEL_2000, EXCEL_2007
                         sqlText = "UPDATE [" & (Trim(tableName)) & "$] SET [" &
                              MarkFldName & "]=? WHERE [" &
                              CollateFldName & "]=?"
@@ -79,7 +79,7 @@ Partial Module Module_Main
                 End Select
 
                 Select Case dbFileTypeFlag
-                    Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30, 20, 21
+                    Case MSACCESS_2000, MSACCESS, EXCEL_2000, EXCEL_2007, 30, 20, 21
 
                         Dim Connect As New OleDbConnection(setConnectionString)
                         Try
@@ -157,7 +157,7 @@ Partial Module Module_Main
                     F_Calvibex.lblState.Refresh()
 
                     Select Case dbFileTypeFlag
-                        Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL, 20, 21
+                        Case MSACCESS_2000, MSACCESS, 20, 21
                             sqlText = "UPDATE [" & (Trim(tableName)) & "] SET [" &
                          MarkFldName & "]= 1 WHERE [" &
                             CollateFldName & "]=?"
@@ -180,7 +180,7 @@ Partial Module Module_Main
                             sqlParams = New String() {TmpCollateMembers(il).Trim}
                             q = q + 1
 
-                        Case MSACCESS_2007, EXCEL_2007
+                        Case EXCEL_2000, EXCEL_2007
                             sqlText = "UPDATE [" & (Trim(tableName)) & "$] SET [" &
                              MarkFldName & "]= 1 WHERE [" &
                             CollateFldName & "]=?"
@@ -189,7 +189,7 @@ Partial Module Module_Main
                     End Select
 
                     Select Case dbFileTypeFlag
-                        Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30, 20, 21
+                        Case MSACCESS_2000, MSACCESS, EXCEL_2000, EXCEL_2007, 30, 20, 21
 
                             Dim Connect As New OleDbConnection(setConnectionString)
                             Try
@@ -285,7 +285,7 @@ Partial Module Module_Main
         Try
 
             Select Case dbFileTypeFlag
-                Case MSACCESS_2000, MSACCESS, EXCEL_2003, EXCEL, 20, 21
+                Case MSACCESS_2000, MSACCESS, 20, 21
                     sqlText = "UPDATE [" & (tableName.Trim) & "] SET [" &
                  MarkFldName & "]= 1 WHERE [" &
                     CollateFldName & "]=?"
@@ -303,7 +303,7 @@ Partial Module Module_Main
                     CollateFldName & "=?"
                     q = q + 1
 
-                Case MSACCESS_2007, EXCEL_2007
+                Case EXCEL_2000, EXCEL_2007
                     sqlText = "UPDATE [" & (tableName.Trim) & "$] SET [" &
                      MarkFldName & "]= 1 WHERE [" &
                     CollateFldName & "]=?"
@@ -312,7 +312,7 @@ Partial Module Module_Main
             End Select
 
             Select Case dbFileTypeFlag
-                Case MSACCESS_2000, MSACCESS, MSACCESS_2007, EXCEL_2003, EXCEL, EXCEL_2007, 30, 20, 21
+                Case MSACCESS_2000, MSACCESS, EXCEL_2000, EXCEL_2007, 30, 20, 21
 
                     Dim Connect As New OleDbConnection(setConnectionString)
                     Try

@@ -29,9 +29,7 @@ Partial Module Module_Main
     ' the table by its bare name, Excel workbooks (10 Excel 8.0, 11 Excel 12.0) the sheet as [name$].
     Public Const MSACCESS_2000 As Short = 0
     Public Const MSACCESS As Short = 1
-    Public Const EXCEL_2003 As Short = MSACCESS_2000
-    Public Const EXCEL As Short = MSACCESS
-    Public Const MSACCESS_2007 As Short = 10
+    Public Const EXCEL_2000 As Short = 10
     Public Const EXCEL_2007 As Short = 11
 
     ' Results of CollateMailData/CollateMailData2; -301 and -302 are the codes FErrorLog explains.
