@@ -187,7 +187,7 @@ Friend Class FErrorLog
     End Sub
 
     Private Sub FErrorLog_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
-        ColumnsWidthControl()
+        If DataGridView1.DataSource IsNot Nothing Then ColumnsWidthControl()
     End Sub
 
     Private Sub FErrorLog_SizeChanged(sender As Object, e As EventArgs) Handles Me.SizeChanged

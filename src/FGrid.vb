@@ -33,10 +33,10 @@ Friend Class FGrid
 			Dim buff As StringBuilder = New StringBuilder()
 			Try
 				For cnt = 0 To DataGridView1.Rows.Count - 1
-					If Not DataGridView1.Rows(cnt).Cells(0).Value = Nothing Then
+					If Not String.IsNullOrEmpty(Convert.ToString(DataGridView1.Rows(cnt).Cells(0).Value)) Then
 						' Each pair is written as two quoted fields and CRLF, the format
-						' setDataGrid reads back. Rows with an empty item name are left out.
-						buff.Append("""" & DataGridView1.Rows(cnt).Cells(0).Value.ToString & """" & "," & """" & DataGridView1.Rows(cnt).Cells(1).Value.ToString & """" & vbCrLf)
+						' setDataGrid reads back. Rows with an empty or cleared item name are left out.
+						buff.Append("""" & DataGridView1.Rows(cnt).Cells(0).Value.ToString & """" & "," & """" & Convert.ToString(DataGridView1.Rows(cnt).Cells(1).Value) & """" & vbCrLf)
 					End If
 				Next
 				' Written with the file functions that read it back (setDataGrid, getExcelFieldName),

@@ -119,7 +119,7 @@ Friend Class FLogData
 	''' step.
 	''' </summary>
 	Private Sub FLogData_ResizeEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ResizeEnd
-		ColumnsWidthControl()
+		If DataGridView1.DataSource IsNot Nothing Then ColumnsWidthControl()
 	End Sub
 	
 	Private Sub FLogData_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged

@@ -307,15 +307,16 @@ Partial Friend Class FRegist
     '*　　機能：保存先テーブルのオートインクリメント型フィールド存在確認
     '*　引数　: なし
     '*  機能説明：
-    '*　戻り値: なし
+    '*　戻り値: Cancel で保存をやめるとき False
     '*==========================================================================================
-    Private Sub mysqlAiCheck()
+    Private Function mysqlAiCheck() As Boolean
         Dim DBConnect As New ADODB.Connection
         Dim DBRecordset As New ADODB.Recordset
 
         Dim sqlcmd As String
 
         Dim strTable As String = ""
+        mysqlAiCheck = True
 
         ' The first sub-table flag off means the main table whatever the second flag says; both on
         ' means sub-table 2; only the first on means sub-table 1.
@@ -350,7 +351,7 @@ Partial Friend Class FRegist
         DBRecordset.Open(sqlcmd, DBConnect)
         ' An empty recordset has BOF and EOF both true.
         If DBRecordset.BOF Or DBRecordset.EOF Then
-            MessageBox.Show(strTable & "にオートインクリメント型のフィールドがありません。" & vbCrLf & "正しく更新できない場合がありますがよろしいですか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
+            mysqlAiCheck = MessageBox.Show(strTable & "にオートインクリメント型のフィールドがありません。" & vbCrLf & "正しく更新できない場合がありますがよろしいですか？", _AssemblyName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question) <> DialogResult.Cancel
         End If
 
         DBRecordset.Close()
@@ -360,13 +361,13 @@ Partial Friend Class FRegist
         DBConnect.Close()
         DBConnect = Nothing
         DBRecordset = Nothing
-        Exit Sub
+        Exit Function
 Err_Handler:
         DBConnect.Close()
         DBConnect = Nothing
         DBRecordset = Nothing
 Err_Connect:
-    End Sub
+    End Function
     '*==========================================================================================
     '*　　機能：ConnetList テキストファイル名のリスト更新
     '*　引数　: なし

@@ -713,7 +713,7 @@ Partial Friend Class FRegist
             End If
 
             If dbFileTypeFlag = 40 Then
-                Call mysqlAiCheck()
+                If Not mysqlAiCheck() Then Exit Sub
             End If
 
             ' Modes 0 and 2 both add a new setting, and 1 changes the existing one. Any other

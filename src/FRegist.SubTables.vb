@@ -370,10 +370,9 @@ Partial Friend Class FRegist
     '-----------------------------------------------------this Line for Extraction Main Item
     Private Sub MarkType_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MarkType.TextChanged
 
-        ' MarkType must hold an integer, because Integer.Parse throws on empty or non-numeric text
-        ' and this handler does not catch it. Codes 1 to 5 are half-width marks, 11 to 15 their
-        ' full-width forms and 21 the lenticular bracket. Other numbers leave MarkList.Text
-        ' unchanged.
+        ' Codes 1 to 5 are half-width marks, 11 to 15 their full-width forms and 21 the lenticular
+        ' bracket. Other numbers, empty or non-numeric text leave MarkList.Text unchanged.
+        If Not Integer.TryParse(MarkType.Text, Nothing) Then Exit Sub
         If (Integer.Parse(MarkType.Text) = 1) Then
             Me.MarkList.Text = ": (半角ｺﾛﾝ)"
         ElseIf (Integer.Parse(MarkType.Text) = 2) Then

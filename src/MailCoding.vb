@@ -121,7 +121,7 @@ Module MailCoding
                 ep(0) = tmpHeader.IndexOf(Chr(13) & Chr(10), intSubject + 2)
                 tmpQP = tmpHeader.IndexOf("=?", intSubject + 2)
                 Try
-                    dataSubject(0) = tmpHeader.Substring(tmpQP, ep(0) - intSubject).Trim()
+                    dataSubject(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
                 Catch ex As Exception
                     dataSubject(0) = ""
                 End Try
@@ -291,11 +291,12 @@ Base64_Pass:
         Try
 
 
-            boundary_S = AllStr.IndexOf(boundary, s) + boundary.Length
+            boundary_S = AllStr.IndexOf(boundary, s)
 
             If boundary_S = -1 Then
                 Return ""
             End If
+            boundary_S += boundary.Length
 
             boundary_E = AllStr.IndexOf(boundary, boundary_S + 1)
 
@@ -387,7 +388,7 @@ Base64_Pass:
             If ep(0) = intFrom Then
                 ep(0) = tmpHeader.IndexOf(Chr(13) & Chr(10), intFrom + 2)
                 tmpQP = tmpHeader.IndexOf("=?", intFrom + 2)
-                dataFrom(0) = tmpHeader.Substring(tmpQP, ep(0) - intFrom).Trim()
+                dataFrom(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
 
             Else
                 dataFrom(0) = tmpHeader.Substring(intFrom, ep(0) - intFrom).Trim()
@@ -577,7 +578,7 @@ Base64_Pass:
         If ep(0) = intTo Then
             ep(0) = tmpHeader.IndexOf(Chr(13) & Chr(10), intTo + 2)
             tmpQP = tmpHeader.IndexOf("=?", intTo + 2)
-            dataTo(0) = tmpHeader.Substring(tmpQP, ep(0) - intTo).Trim()
+            dataTo(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
 
         Else
             dataTo(0) = tmpHeader.Substring(intTo, ep(0) - intTo).Trim()
@@ -765,7 +766,7 @@ Base64_Pass:
         If ep(0) = intTo Then
             ep(0) = tmpHeader.IndexOf(Chr(13) & Chr(10), intTo + 2)
             tmpQP = tmpHeader.IndexOf("=?", intTo + 2)
-            dataTo(0) = tmpHeader.Substring(tmpQP, ep(0) - intTo).Trim()
+            dataTo(0) = tmpHeader.Substring(tmpQP, ep(0) - tmpQP).Trim()
 
         Else
             dataTo(0) = tmpHeader.Substring(intTo, ep(0) - intTo).Trim()

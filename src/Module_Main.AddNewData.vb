@@ -327,8 +327,7 @@ Partial Module Module_Main
                                 End Try
                             Case OleDbType.Char
                                 Try
-                                    ' CChar keeps only the first character, so "abc" stores "a".
-                                    drow(fieldName) = CChar(fieldData(intCou))
+                                    drow(fieldName) = fieldData(intCou)
                                     intRecCount += 1
                                 Catch err As Exception
                                     blErr = True
@@ -350,8 +349,7 @@ Partial Module Module_Main
                                 End Try
                             Case OleDbType.WChar
                                 Try
-                                    ' Only the first character is stored, as for Char.
-                                    drow(fieldName) = CChar(fieldData(intCou))
+                                    drow(fieldName) = fieldData(intCou)
                                     intRecCount += 1
                                 Catch err As Exception
                                     blErr = True

@@ -329,9 +329,7 @@ Partial Module Module_Main
                                 End Try
                             Case 129 'adChar
                                 Try
-                                    ' Converting a String to Char keeps only its first character,
-                                    ' so "ABC" stores "A"; an empty value never reaches here.
-                                    tmp_rdr(ColName) = CType(fieldData(i), Char)
+                                    tmp_rdr(ColName) = fieldData(i)
                                     valCount += 1
                                 Catch ex As Exception
                                 End Try
@@ -349,7 +347,7 @@ Partial Module Module_Main
                                 End Try
                             Case 130
                                 Try
-                                    tmp_rdr(ColName) = CType(fieldData(i), Char)
+                                    tmp_rdr(ColName) = fieldData(i)
                                     valCount += 1
                                 Catch ex As Exception
                                 End Try

@@ -88,7 +88,7 @@ Partial Module Module_Main
                             AllBoby = tmpPart2(0).Substring(tmpPart2(0).IndexOf(vbCrLf & vbCrLf) + 4)
                             SaveFileTemp = tmp & tmpPart2(0)
                         Else
-                            tmpPart2(1) = PartExtract(tmpPart(iCount), file, tmpPart2(0).Length)
+                            tmpPart2(1) = PartExtract(tmpPart(iCount), file2, tmpPart2(0).Length)
                             If getContentType(tmpPart2(1), tmpPart2(1).ToLower) = "text/plain" Then
                                 AllHeader = tmp & tmpPart2(1).Substring(0, tmpPart2(1).IndexOf(vbCrLf & vbCrLf))
                                 AllBoby = tmpPart2(1).Substring(tmpPart2(1).IndexOf(vbCrLf & vbCrLf) + 4)
@@ -123,7 +123,7 @@ Partial Module Module_Main
                                 AllBoby = tmpPart3(0).Substring(tmpPart3(0).IndexOf(vbCrLf & vbCrLf) + 4)
                                 SaveFileTemp = tmp & tmpPart3(0)
                             Else
-                                tmpPart3(1) = PartExtract(tmpPart2(0), file, tmpPart3(0).Length)
+                                tmpPart3(1) = PartExtract(tmpPart2(0), file3, tmpPart3(0).Length)
                                 If getContentType(tmpPart3(1), tmpPart3(1).ToLower) = "text/plain" Then
                                     AllHeader = tmp & tmpPart3(1).Substring(0, tmpPart3(1).IndexOf(vbCrLf & vbCrLf))
                                     AllBoby = tmpPart3(1).Substring(tmpPart3(1).IndexOf(vbCrLf & vbCrLf) + 4)
@@ -131,7 +131,7 @@ Partial Module Module_Main
                                 End If
                             End If
                         Else
-                            tmpPart2(1) = PartExtract(tmpPart(iCount), file, tmpPart2(0).Length)
+                            tmpPart2(1) = PartExtract(tmpPart(iCount), file2, tmpPart2(0).Length)
                             If getContentType(tmpPart2(1), tmpPart2(1).ToLower) = "text/plain" Then
                                 AllHeader = tmp & tmpPart2(1).Substring(0, tmpPart2(1).IndexOf(vbCrLf & vbCrLf))
                                 AllBoby = tmpPart2(1).Substring(tmpPart2(1).IndexOf(vbCrLf & vbCrLf) + 4)
@@ -212,7 +212,7 @@ Partial Module Module_Main
                             AllBoby = tmpPart(0).Substring(tmpPart(0).IndexOf(vbCrLf & vbCrLf) + 4)
                             SaveFileTemp = tmp2 & tmpPart(0)
                         Else
-                            tmpPart(1) = PartExtract(s, file, tmpPart(0).Length)
+                            tmpPart(1) = PartExtract(bodyContent, file, tmpPart(0).Length)
                             If getContentType(tmpPart(1), tmpPart(1).ToLower) = "text/plain" Then
                                 AllHeader = tmp2 & tmpPart(1).Substring(0, tmpPart(1).IndexOf(vbCrLf & vbCrLf))
                                 AllBoby = tmpPart(1).Substring(tmpPart(1).IndexOf(vbCrLf & vbCrLf) + 4)

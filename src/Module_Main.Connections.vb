@@ -582,6 +582,7 @@ Partial Module Module_Main
         Catch ex As Exception
 
             getExcelFieldName = -1
+            FileClose(1)
             Exit Function
         Finally
             ' If Err holds a positive number on exit, it replaces the result with its negative.

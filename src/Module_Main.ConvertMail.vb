@@ -214,7 +214,7 @@ Partial Module Module_Main
 
                 ' A blank line ends the header. A file with only LF or only CR line ends is first
                 ' converted to CRLF, so the later CRLF searches and the header substring work the
-                ' same for every file.
+                ' same for every file. A file without a blank line is all header.
                 intStartBodyNum = sAllMailMessage.IndexOf(vbCrLf & vbCrLf)
                 If intStartBodyNum = -1 Then '最初の改行文字すら無ければ
                     intStartBodyNum = sAllMailMessage.IndexOf(vbLf & vbLf)
@@ -228,7 +228,7 @@ Partial Module Module_Main
                         intStartBodyNum = sAllMailMessage.IndexOf(vbCrLf & vbCrLf)
                     End If
                 End If
-
+                If intStartBodyNum = -1 Then intStartBodyNum = sAllMailMessage.Length
 
                 tmpHeader = sAllMailMessage.Substring(0, intStartBodyNum)
                 strMsgHeader = tmpHeader
@@ -443,10 +443,11 @@ IM_OK:
             End If
 
         Catch ex As Exception
+            Return -105
         End Try
 
-        ' Nothing becomes 0 for Short. A full run and a run ended by an exception both return 0;
-        ' only setup checks return negative codes.
+        ' Nothing becomes 0 for Short. A full run returns 0, a run ended by an exception -105, and
+        ' setup checks return their own negative codes.
         Return Nothing
 
     End Function

@@ -62,7 +62,7 @@ Partial Module Module_Main
         Do While readData.Read()
             rtnCnt = rtnCnt + 1
 
-            If IsDBNull(readData("POP3Port").ToString()) Then
+            If IsDBNull(readData("POP3Port")) Then
                 POP3PortNum = 110
             Else
                 POP3PortNum = readData("POP3Port").ToString()
@@ -158,7 +158,7 @@ Partial Module Module_Main
             End If
 
             'view mode
-            If (readData("TableMode").ToString() = 3) Then
+            If (readData("TableMode").ToString() = "3") Then
                 'TableModeの設定
                 If IsDBNull(readData("MessageFld").ToString()) Then
                     rtnInfo(rtnCnt).Result = "本文出力フィールド名が設定されておりません。"
@@ -173,7 +173,7 @@ Partial Module Module_Main
             End If
 
             'check mode
-            If (readData("TableMode").ToString() = 4) Then
+            If (readData("TableMode").ToString() = "4") Then
 
                 If IsDBNull(readData("CollateType").ToString()) Then
                     rtnInfo(rtnCnt).Result = "照合方法が設定されておりません。"
@@ -199,16 +199,16 @@ Partial Module Module_Main
             End If
 
             'per subject
-            If readData("SubjectMode").ToString() = 1 Then
+            If readData("SubjectMode").ToString() = "1" Then
                 PerSubject = 1
-            ElseIf readData("SubjectMode").ToString() = 0 Then
+            ElseIf readData("SubjectMode").ToString() = "0" Then
                 PerSubject = 0
-            ElseIf readData("SubjectMode").ToString() = 2 Then
+            ElseIf readData("SubjectMode").ToString() = "2" Then
                 PerSubject = 2
             End If
 
             'dbFileType
-            If IsDBNull(readData("dbFileType").ToString()) Then
+            If IsDBNull(readData("dbFileType")) Then
                 dbFileTypeFlag = 0
             Else
                 dbFileTypeFlag = readData("dbFileType").ToString()
@@ -258,7 +258,7 @@ Partial Module Module_Main
             'content type check
             If readData("ContentTypeCheck") = True Then
                 TypeCheckFlag = 1
-                If IsDBNull(readData("CharsetText").ToString()) = True Then
+                If IsDBNull(readData("CharsetText")) = True Then
                     strCharset = DEFAULT_CHARASET
                 Else
                     strCharset = readData("CharsetText").ToString()

@@ -36,9 +36,9 @@ Partial Module Module_Main
         wContentDisposition = getDisposition(wHeader, wContentTypeLower)
         wStrArry = wContentType.Split("/"c)
 
-        ' Only the c = 0 pass adds the trailing backslash. The change is made to the shared
-        ' strAttachFolder, so it persists for later parts.
-        If c = 0 AndAlso Not strAttachFolder.EndsWith("\") Then strAttachFolder &= "\"
+        ' The trailing backslash is added to the shared strAttachFolder, so it persists for later
+        ' parts.
+        If Not strAttachFolder.EndsWith("\") Then strAttachFolder &= "\"
 
         If (wStrArry(0) = "text" And wStrArry(1) <> "csv") Or wStrArry(0) = "message" Then
             If wStrArry(1) = "plain" Then 'text/plain

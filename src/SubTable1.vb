@@ -38,10 +38,10 @@ Module SubTable1
                 ' A record label must be preceded by CRLF. A label in the first two characters
                 ' makes StartPos - 2 less than 1, Mid throws, and the whole call returns -106.
                 If Mid(tmpData, StartPos - 2, 2) = vbCrLf Then
-                    ' Each record runs from its label up to the next label, and the first runs to
+                    ' Each record runs from its label up to the next label, and the last runs to
                     ' the end of the message. Labels at 10, 50 and 90 in a 120-character message
-                    ' give Mid(10, 111), Mid(50, 40) and Mid(90, 31).
-                    subData = Mid(tmpData, StartPos, tmpStrLen - StartPos + If(tmpStrLen = Len(tmpData), 1, 0))
+                    ' give Mid(10, 40), Mid(50, 40) and Mid(90, 31).
+                    subData = Mid(tmpData, StartPos, sub2EndPos - StartPos + If(sub2EndPos = Len(tmpData), 1, 0))
                     Call setSubTextData(subData)
                     tmpRtn = addSubNewData()
 
@@ -430,6 +430,7 @@ Module SubTable1
 h_getFieldName1:
         If (Err.Number > 0) Then
             getSubExcelFieldName = -Err.Number
+            FileClose(1)
         End If
         On Error GoTo 0
     End Function
@@ -538,8 +539,8 @@ h_getFieldName1:
 
     ''' <summary>
     ''' Converts the current record's values to the column types in schema1 and inserts them into
-    ''' SubTable1Name with the main link value. Returns 0, -106, or -109 when the new link number
-    ''' cannot be read.
+    ''' SubTable1Name with the main link value. Returns 0, -106 (also when the insert fails), or -109
+    ''' when the new link number cannot be read.
     ''' </summary>
     Public Function addSubNewData() As Short
         Dim cnt1, cnt2 As Short
@@ -636,12 +637,12 @@ h_getFieldName1:
                                 End Try
                             Case 129
                                 Try
-                                    r.Item(tmpStr2) = CChar(subfieldData(cnt2))
+                                    r.Item(tmpStr2) = subfieldData(cnt2)
                                 Catch ex As Exception
                                 End Try
                             Case 130
                                 Try
-                                    r.Item(tmpStr2) = CChar(subfieldData(cnt2))
+                                    r.Item(tmpStr2) = subfieldData(cnt2)
                                 Catch ex As Exception
 
                                 End Try
@@ -1027,7 +1028,7 @@ h_getFieldName1:
             End If
 
         Catch ex As Exception
-
+            addSubNewData = -106
         End Try
     End Function
 End Module

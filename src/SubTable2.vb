@@ -54,16 +54,17 @@ Module SubTable2
             ''配列格纳(--------)   「tmpData」の一时保管から「Fields(1)」の切り
             tmpPos = InStr(Pos + 1, tmpData, subExcelField2(1).ExcelName)
             Pos = tmpPos
-            tmpPos = Len(tmpData)
+            tmpPos = InStr(Pos + 1, tmpData, subExcelField2(1).ExcelName)
+            If tmpPos = 0 Then tmpPos = Len(tmpData)
             Do While Pos > 0
                 If sub2EndPos > Pos And Pos > sub2StartPos Then
                     If sub2EndPos <> Len(tmpData) Then
                         ' A label counts only at the start of a line, right after CR LF, and only
                         ' at positions strictly between sub2StartPos and sub2EndPos.
                         If Mid(tmpData, Pos - 2, 2) = Chr(13) & Chr(10) Then
-                            ' The block runs from this label up to sub2EndPos, not to the next
-                            ' occurrence of the label.
-                            tmpText = Mid(tmpData, Pos, sub2EndPos - Pos) ''一个邮件区域的数据
+                            ' The block runs from this label up to the next occurrence of the label,
+                            ' or up to sub2EndPos when that comes first.
+                            tmpText = Mid(tmpData, Pos, Math.Min(tmpPos, sub2EndPos) - Pos) ''一个邮件区域的数据
                             Call setSubTextData2(tmpText) ''邮件区域的各区内容的设置
                             ret = addSubNewData2()
                             cnt = cnt + 1
@@ -82,7 +83,7 @@ Module SubTable2
                             End If
                         Next tmpS
                         If Mid(tmpData, Pos - 2, 2) = Chr(13) & Chr(10) Then
-                            tmpText = Mid(tmpData, Pos, sub2EndPos - Pos + If(sub2EndPos = Len(tmpData), 1, 0)) ''一个邮件区域的数据
+                            tmpText = Mid(tmpData, Pos, Math.Min(tmpPos, sub2EndPos) - Pos + If(Math.Min(tmpPos, sub2EndPos) = Len(tmpData), 1, 0)) ''一个邮件区域的数据
                             Call setSubTextData2(tmpText) ''邮件区域的各区内容的设置
 
 
@@ -575,6 +576,7 @@ Module SubTable2
 catchError:
         If Err.Number > 0 Then
             getSubExcelFieldName2 = -Err.Number
+            FileClose(1)
         End If
 
         On Error GoTo 0
@@ -845,7 +847,7 @@ catchError:
 
                             Case Is = 129
                                 Try
-                                    row(columnname) = CChar(subfieldData2(i))
+                                    row(columnname) = subfieldData2(i)
                                 Catch ex As Exception
 
                                 End Try
@@ -867,7 +869,7 @@ catchError:
                             Case Is = 130
 
                                 Try
-                                    row(columnname) = CChar(subfieldData2(i))
+                                    row(columnname) = subfieldData2(i)
                                 Catch ex As Exception
 
                                 End Try

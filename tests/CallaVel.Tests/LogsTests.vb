@@ -124,7 +124,7 @@ Public Class LogsTests
     End Sub
 
     ' A cell clicked a second time is being edited: the row deleted then leaves the grid as it left the file.
-    ' The bottom row deleted next leaves a data row current, and all the rest go after it.
+    ' The bottom row deleted next leaves a data row current, and all the rest go after it; the emptied window can be resized.
     <Theory>
     <InlineData("mnuEventLog", "eventLog", "Account", True)>
     <InlineData("mnuErrLog", "errorLog", "subject", True)>
@@ -152,6 +152,8 @@ Public Class LogsTests
                                     afterBottom = listed() & " = " & Sql("SELECT " & key & " FROM " & table & " ORDER BY 1")
                                     Ui.Click(f, "mnuAllDel")
                                     left = grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow)
+                                    ' The user then resizes the emptied window.
+                                    f.GetType().GetMethod("OnResizeEnd", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
                                 End Sub, ok, ok, ok, ok)
         Assert.Equal(fileAfter, shown)
         Assert.Equal(top & " = " & top, afterBottom)

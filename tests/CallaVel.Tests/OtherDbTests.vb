@@ -180,6 +180,14 @@ Public Class OtherDbTests
                                       Ui.Ctl(Of RadioButton)(f, "Method2").Checked = True
                                       Ui.Ctl(Of Control)(f, "FileFolder").Text = Work
                                       Ui.Ctl(Of RadioButton)(f, "Option5").Checked = True
+                                      If type = 40 Then
+                                          ' Cancel at MySQL's auto-increment warning keeps the editor open and saves nothing; OK saves.
+                                          Ui.Answer(DialogResult.Cancel)
+                                          Ui.Click(f, "Ok_Button")
+                                          Assert.True(f.Visible)
+                                          Assert.Equal("", Saved())
+                                          Ui.Answer(DialogResult.OK)
+                                      End If
                                       Ui.Click(f, "Ok_Button")
                                   End Sub))
                        Ui.Click(list, "NewRuleButton")
@@ -189,12 +197,17 @@ Public Class OtherDbTests
         Done()
         ' MySQL's auto-increment check warns that table c has no such column.
         Assert.Equal(type = 40, Ui.Boxes.Any(Function(b) b.Contains("オートインクリメント")))
+        Assert.Equal(type & ",c,code,mark", Saved())
+    End Sub
+
+    ' The rule named r as the editor saved it: type, table, collate and mark fields.
+    Private Function Saved() As String
         Using cn As New SqliteConnection("Data Source=" & Path.Combine(App.UserData, "bppRule.nbs")), cmd = cn.CreateCommand()
             cn.Open()
             cmd.CommandText = "SELECT dbFileType || ',' || TableName || ',' || CollateFld || ',' || MarkFld FROM ConnectRule WHERE SettingName = 'r'"
-            Assert.Equal(type & ",c,code,mark", cmd.ExecuteScalar())
+            Return Convert.ToString(cmd.ExecuteScalar())
         End Using
-    End Sub
+    End Function
 
     <Theory>
     <InlineData(10)>

@@ -160,13 +160,20 @@ Namespace Receive
             Assert.Equal("1,注文,山田,4", Rows(Target, "SELECT * FROM T"))
         End Sub
 
-        <Fact>
-        Public Sub HeaderColumnsAndTheWholeBodyGoToTheirFields()
+        ' Folded: each header is empty after its colon and its encoded value is on the next line (a decoded
+        ' name is joined to its address).
+        <Theory>
+        <InlineData(False, "Taro <taro@example.com>")>
+        <InlineData(True, "Taro<taro@example.com>")>
+        Public Sub HeaderColumnsAndTheWholeBodyGoToTheirFields(ByVal folded As Boolean, ByVal from As String)
             Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Subject VARCHAR(255), [From] VARCHAR(255), [To] VARCHAR(255), Body MEMO TEXT)")
-            Put(Nothing, Mail("問い合わせ", "一行目" & vbLf & "二行目"))
+            Dim word = Function(x As String) vbLf & " =?UTF-8?B?" & Convert.ToBase64String(Encoding.UTF8.GetBytes(x)) & "?="
+            Dim m = Mail("問い合わせ", "一行目" & vbLf & "二行目")
+            If folded Then m = m.Replace(" 問い合わせ", word("問い合わせ")).Replace(" Taro <", word("Taro") & " <").Replace("To: orders@example.com", "To:" & word("orders@example.com"))
+            Put(Nothing, m)
             Rule("TableMode", 3, "MessageFld", "Body")
             Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
-            Assert.Equal("1,問い合わせ,Taro <taro@example.com>,orders@example.com,一行目" & vbCrLf & "二行目", Rows(Target, "SELECT * FROM T").TrimEnd())
+            Assert.Equal("1,問い合わせ," & from & ",orders@example.com,一行目" & vbCrLf & "二行目", Rows(Target, "SELECT * FROM T").TrimEnd())
         End Sub
 
         <Theory>
@@ -206,6 +213,61 @@ Namespace Receive
             Assert.Equal("1,山田", Rows(Target, "SELECT * FROM T"))
             Assert.Equal("りんご,2,1,1|みかん,5,1,2", Rows(Target, "SELECT * FROM S1"))
             Assert.Equal("赤い,青森,1|甘い,愛媛,2", Rows(Target, "SELECT * FROM S2"))
+        End Sub
+
+        ' A block without a field leaves it empty, and a block's last field ends at the next block.
+        <Fact>
+        Public Sub EachSubTableBlockKeepsToItsOwnLines()
+            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
+                "CREATE TABLE S1 (Item VARCHAR(50), Qty LONG, OrderID LONG, ID INTEGER PRIMARY KEY AUTOINCREMENT);" &
+                "CREATE TABLE S2 (Note VARCHAR(50), Origin VARCHAR(50), S1ID LONG)")
+            File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf & """数量："",""Qty""" & vbCrLf)
+            File.WriteAllText(Path.Combine(Work, "s2.csv"), """備考："",""Note""" & vbCrLf & """産地："",""Origin""" & vbCrLf)
+            Put(Nothing, Mail("注文", "Name: 山田" & vbLf & "品名：りんご" & vbLf & "備考：赤い" & vbLf & "備考：丸い" & vbLf & "産地：青森" & vbLf &
+                                      "品名：みかん" & vbLf & "数量：5" & vbLf & "備考：甘い" & vbLf & "産地：愛媛"))
+            Rule("subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "S1", "subLinkName", "ID", "mainLinkName", "OrderID",
+                 "subTableFlag2", 1, "subExcelFileName2", Path.Combine(Work, "s2.csv"), "subTableName2", "S2", "subTable2LinkName", "ID", "subTable1LinkName", "S1ID")
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Equal("りんご,,1,1|みかん,5,1,2", Rows(Target, "SELECT * FROM S1"))
+            Assert.Equal("赤い,,1|丸い,青森,1|甘い,愛媛,2", Rows(Target, "SELECT * FROM S2"))
+        End Sub
+
+        <Fact>
+        Public Sub ASubTableRowThatCannotBeWrittenFailsTheMail()
+            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
+                "CREATE TABLE S1 (Item VARCHAR(50), Code VARCHAR(10) NOT NULL, OrderID LONG)")
+            File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf)
+            Put(Nothing, Mail("注文", "Name: 山田" & vbLf & "品名：りんご"))
+            Rule("subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "S1", "subLinkName", "ID", "mainLinkName", "OrderID")
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Equal("-106", Rows(LogFile, "SELECT ErrorCode FROM errorLog"))
+            Assert.Equal("1通エラー。", Rows(LogFile, "SELECT Result FROM eventLog WHERE rtnNG>0"))
+        End Sub
+
+        ' A definition file with an odd number of values stops the rule; once mended, the next run reads it.
+        <Theory>
+        <InlineData("main.csv")>
+        <InlineData("s1.csv")>
+        <InlineData("s2.csv")>
+        Public Sub ADefinitionFileWithAValueMissingIsReadOnceMended(ByVal odd As String)
+            Dim main = Setup("CREATE TABLE Orders (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
+                "CREATE TABLE Items (ID INTEGER PRIMARY KEY AUTOINCREMENT, OrderID LONG, Item VARCHAR(50));" &
+                "CREATE TABLE Notes (ID INTEGER PRIMARY KEY AUTOINCREMENT, ItemID LONG, Note VARCHAR(50))")
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            Dim defs As New Dictionary(Of String, String) From {{"main.csv", """氏名："",""Name"""}, {"s1.csv", """品名："",""Item"""}, {"s2.csv", """メモ："",""Note"""}}
+            For Each d In defs
+                File.WriteAllText(Path.Combine(Work, d.Key), d.Value & If(d.Key = odd, vbCrLf & """数量：""", "") & vbCrLf)
+            Next
+            File.WriteAllText(Path.Combine(dir, "1.eml"), Mail("注文", "氏名：木村" & vbLf & "品名：ペン" & vbLf & "メモ：青").Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir, "TableName", "Orders", "TableMode", 2, "Separator", 11, "ExcelFileName", Path.Combine(Work, "main.csv"),
+                 "subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "Items", "subLinkName", "ID", "mainLinkName", "OrderID",
+                 "subTableFlag2", 1, "subExcelFileName2", Path.Combine(Work, "s2.csv"), "subTableName2", "Notes", "subTable2LinkName", "ID", "subTable1LinkName", "ItemID")
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("定義ファイルを確認してください。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=2"))
+            File.WriteAllText(Path.Combine(Work, odd), defs(odd) & vbCrLf)
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("1,1,青", Rows(Target, "SELECT * FROM Notes"))
         End Sub
 
         <Fact>
@@ -527,6 +589,45 @@ Namespace Receive
             Rule("ReceiveMethod", 1, "ConvertFolder", dir)
             Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
             Assert.Equal("1,<taro@example.com>,山田", Rows(Target, "SELECT * FROM T"))
+        End Sub
+
+        ' A file with no blank line is all header and the others are still read; a file that cannot be read fails the rule.
+        <Fact>
+        Public Sub AnEmlWithoutABodyIsPassedOverAndAnUnreadableOneReported()
+            Dim main = Setup(Orders)
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            File.WriteAllText(Path.Combine(dir, "1.eml"), "From: taro@example.com" & vbCrLf & "Subject: 注文1" & vbCrLf)
+            File.WriteAllText(Path.Combine(dir, "2.eml"), Mail("注文2", "Name: 山田").Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir)
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("注文2,山田", Rows(Target, "SELECT Subject, Name FROM T"))
+            Assert.Equal("1通正常処理。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=2"))
+            Process.Start("ln", "-s " & Path.Combine(Work, "gone.eml") & " " & Path.Combine(dir, "3.eml")).WaitForExit()
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("何らかの理由でメールの取得に失敗しました。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=4"))
+        End Sub
+
+        ' The plain text part follows an HTML part: in a nested alternative, a related part (also holding
+        ' an alternative) and a forwarded message.
+        <Theory>
+        <InlineData("multipart/mixed", "multipart/alternative")>
+        <InlineData("multipart/mixed", "multipart/related")>
+        <InlineData("multipart/mixed", "multipart/related", "multipart/alternative")>
+        <InlineData("message/rfc822", "multipart/alternative")>
+        Public Sub ThePlainTextAfterAnHtmlPartIsRead(ByVal ParamArray types As String())
+            Dim main = Setup(Orders)
+            Dim html = "Content-Type: text/html; charset=utf-8" & vbLf & vbLf & "<html><body><p>ご注文ありがとうございます。お届けは来週の予定です。</p></body></html>" & vbLf
+            Dim text = "Content-Type: text/plain; charset=utf-8" & vbLf & "Content-Transfer-Encoding: 8bit" & vbLf & vbLf & "Name: 山田" & vbLf
+            Dim part = "--b" & (types.Length - 1) & vbLf & html & "--b" & (types.Length - 1) & vbLf & text & "--b" & (types.Length - 1) & "--" & vbLf
+            For i = types.Length - 2 To 0 Step -1
+                Dim head = "Content-Type: " & types(i + 1) & "; boundary=""b" & (i + 1) & """" & vbLf
+                part = If(types(0) = "message/rfc822", head & "Subject: 転送" & vbLf & vbLf & part, "--b" & i & vbLf & head & vbLf & part & "--b" & i & "--" & vbLf)
+            Next
+            Put(Nothing, Mail("注文", part, "Content-Type: " & types(0) & If(types(0) = "message/rfc822", "", "; boundary=""b0""")))
+            Rule()
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Equal("山田", Rows(Target, "SELECT Name FROM T"))
         End Sub
 
         <Fact>
