@@ -198,38 +198,24 @@ Namespace Receive
             Assert.Equal("1,taro@example.com,2024/03/05 " & time & ",山田", Rows(Target, "SELECT * FROM T"))
         End Sub
 
-        <Fact>
-        Public Sub SubTableRowsAreLinkedToTheirParents()
+        ' Lines are joined by "/". In the second mail a block without a field leaves it empty, and a
+        ' block's last field ends at the next block.
+        <Theory>
+        <InlineData("品名：りんご/数量：2/備考：赤い/産地：青森", "りんご,2,1,1|みかん,5,1,2", "赤い,青森,1|甘い,愛媛,2")>
+        <InlineData("品名：りんご/備考：赤い/備考：丸い/産地：青森", "りんご,,1,1|みかん,5,1,2", "赤い,,1|丸い,青森,1|甘い,愛媛,2")>
+        Public Sub SubTableRowsAreLinkedToTheirParents(ByVal first As String, ByVal s1 As String, ByVal s2 As String)
             Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
                 "CREATE TABLE S1 (Item VARCHAR(50), Qty LONG, OrderID LONG, ID INTEGER PRIMARY KEY AUTOINCREMENT);" &
                 "CREATE TABLE S2 (Note VARCHAR(50), Origin VARCHAR(50), S1ID LONG)")
             File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf & """数量："",""Qty""" & vbCrLf)
             File.WriteAllText(Path.Combine(Work, "s2.csv"), """備考："",""Note""" & vbCrLf & """産地："",""Origin""" & vbCrLf)
-            Put(Nothing, Mail("注文", "Name: 山田" & vbLf & "品名：りんご" & vbLf & "数量：2" & vbLf & "備考：赤い" & vbLf & "産地：青森" & vbLf &
-                                      "品名：みかん" & vbLf & "数量：5" & vbLf & "備考：甘い" & vbLf & "産地：愛媛"))
+            Put(Nothing, Mail("注文", ("Name: 山田/" & first & "/品名：みかん/数量：5/備考：甘い/産地：愛媛").Replace("/", vbLf)))
             Rule("subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "S1", "subLinkName", "ID", "mainLinkName", "OrderID",
                  "subTableFlag2", 1, "subExcelFileName2", Path.Combine(Work, "s2.csv"), "subTableName2", "S2", "subTable2LinkName", "ID", "subTable1LinkName", "S1ID")
             Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
             Assert.Equal("1,山田", Rows(Target, "SELECT * FROM T"))
-            Assert.Equal("りんご,2,1,1|みかん,5,1,2", Rows(Target, "SELECT * FROM S1"))
-            Assert.Equal("赤い,青森,1|甘い,愛媛,2", Rows(Target, "SELECT * FROM S2"))
-        End Sub
-
-        ' A block without a field leaves it empty, and a block's last field ends at the next block.
-        <Fact>
-        Public Sub EachSubTableBlockKeepsToItsOwnLines()
-            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50));" &
-                "CREATE TABLE S1 (Item VARCHAR(50), Qty LONG, OrderID LONG, ID INTEGER PRIMARY KEY AUTOINCREMENT);" &
-                "CREATE TABLE S2 (Note VARCHAR(50), Origin VARCHAR(50), S1ID LONG)")
-            File.WriteAllText(Path.Combine(Work, "s1.csv"), """品名："",""Item""" & vbCrLf & """数量："",""Qty""" & vbCrLf)
-            File.WriteAllText(Path.Combine(Work, "s2.csv"), """備考："",""Note""" & vbCrLf & """産地："",""Origin""" & vbCrLf)
-            Put(Nothing, Mail("注文", "Name: 山田" & vbLf & "品名：りんご" & vbLf & "備考：赤い" & vbLf & "備考：丸い" & vbLf & "産地：青森" & vbLf &
-                                      "品名：みかん" & vbLf & "数量：5" & vbLf & "備考：甘い" & vbLf & "産地：愛媛"))
-            Rule("subTableFlag", 1, "subExcelFileName", Path.Combine(Work, "s1.csv"), "subTableName", "S1", "subLinkName", "ID", "mainLinkName", "OrderID",
-                 "subTableFlag2", 1, "subExcelFileName2", Path.Combine(Work, "s2.csv"), "subTableName2", "S2", "subTable2LinkName", "ID", "subTable1LinkName", "S1ID")
-            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
-            Assert.Equal("りんご,,1,1|みかん,5,1,2", Rows(Target, "SELECT * FROM S1"))
-            Assert.Equal("赤い,,1|丸い,青森,1|甘い,愛媛,2", Rows(Target, "SELECT * FROM S2"))
+            Assert.Equal(s1, Rows(Target, "SELECT * FROM S1"))
+            Assert.Equal(s2, Rows(Target, "SELECT * FROM S2"))
         End Sub
 
         <Fact>
