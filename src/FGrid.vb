@@ -77,6 +77,7 @@ Friend Class FGrid
 	End Sub
 
 	Private Sub setDataGrid()
+		Dim intFileNo As Integer = 0
 		Try
 
 			Dim strExFileName As String = ""
@@ -98,7 +99,7 @@ Friend Class FGrid
 				Dim sw As New System.IO.StreamWriter(strExFileName, True, System.Text.Encoding.GetEncoding("Shift_Jis"))
 				sw.Close()
 			End If
-			Dim intFileNo As Integer = FreeFile() 'ファイル番号取得
+			intFileNo = FreeFile() 'ファイル番号取得
 			FileOpen(intFileNo, strExFileName, OpenMode.Input)
 			Dim rCnt As Integer = 0
 			Do Until EOF(intFileNo)
@@ -107,8 +108,8 @@ Friend Class FGrid
 				DataGridView1.Rows.Add()
 				' Each line is split on commas and the first and last character of each field are
 				' dropped to remove its quotes, e.g. "氏名","NAME" gives 氏名 and NAME. A line with
-				' fewer than two fields throws, and the Catch ends loading with only the earlier
-				' rows kept.
+				' fewer than two fields throws, and the Catch closes the file and ends loading with
+				' only the earlier rows kept.
 				DataGridView1.Rows(rCnt).Cells(0).Value = strSplitData(0).Substring(1, strSplitData(0).Length - 2)
 				DataGridView1.Rows(rCnt).Cells(1).Value = strSplitData(1).Substring(1, strSplitData(1).Length - 2)
 				rCnt = rCnt + 1
@@ -117,6 +118,7 @@ Friend Class FGrid
 			DataGridView1.RowHeadersWidth = 30
 			FileClose(intFileNo)
 		Catch ex As Exception
+			If intFileNo > 0 Then FileClose(intFileNo)
 		End Try
 	End Sub
 

@@ -254,13 +254,15 @@ Base64_Pass:
                 End If
 
                 '次の行が空白もしくはTabから始まっているか
-                If tmpHeader.Substring(ep(i) + 2, 1) = " " Then
+                If Mid(tmpHeader, ep(i) + 3, 1) = " " Then
                     ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                    dataSubject(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                    If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                    dataSubject(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                     '空白
-                ElseIf tmpHeader.Substring(ep(i) + 2, 1) = Chr(9) Then
+                ElseIf Mid(tmpHeader, ep(i) + 3, 1) = Chr(9) Then
                     ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                    dataSubject(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                    If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                    dataSubject(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                     'Tabは取り除く
                     dataSubject(i + 1) = dataSubject(i + 1).Replace(Chr(9), "")
                 Else
@@ -501,13 +503,15 @@ Base64_Pass:
                 End If
 
                 '次の行が空白もしくはTabから始まっているか
-                If tmpHeader.Substring(ep(i) + 2, 1) = " " Then
+                If Mid(tmpHeader, ep(i) + 3, 1) = " " Then
                     ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                    dataFrom(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                    If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                    dataFrom(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                     '空白
-                ElseIf tmpHeader.Substring(ep(i) + 2, 1) = Chr(9) Then
+                ElseIf Mid(tmpHeader, ep(i) + 3, 1) = Chr(9) Then
                     ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                    dataFrom(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                    If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                    dataFrom(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                     'Tabは取り除く
                     dataFrom(i + 1) = dataFrom(i + 1).Replace(Chr(9), "")
                 Else
@@ -700,13 +704,15 @@ Base64_Pass:
             End If
 
             '次の行が空白もしくはTabから始まっているか
-            If tmpHeader.Substring(ep(i) + 2, 1) = " " Then
+            If Mid(tmpHeader, ep(i) + 3, 1) = " " Then
                 ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                dataTo(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                dataTo(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                 '空白
-            ElseIf tmpHeader.Substring(ep(i) + 2, 1) = Chr(9) Then
+            ElseIf Mid(tmpHeader, ep(i) + 3, 1) = Chr(9) Then
                 ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                dataTo(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                dataTo(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                 'Tabは取り除く
                 dataTo(i + 1) = dataTo(i + 1).Replace(Chr(9), "")
             Else
@@ -888,13 +894,15 @@ Base64_Pass:
             End If
 
             '次の行が空白もしくはTabから始まっているか
-            If tmpHeader.Substring(ep(i) + 2, 1) = " " Then
+            If Mid(tmpHeader, ep(i) + 3, 1) = " " Then
                 ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                dataTo(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                dataTo(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                 '空白
-            ElseIf tmpHeader.Substring(ep(i) + 2, 1) = Chr(9) Then
+            ElseIf Mid(tmpHeader, ep(i) + 3, 1) = Chr(9) Then
                 ep(i + 1) = tmpHeader.IndexOf(Chr(13) & Chr(10), ep(i) + 3)
-                dataTo(i + 1) = tmpHeader.Substring(ep(i) + 2, ep(i + 1) - ep(i)).Trim()
+                If ep(i + 1) = -1 Then ep(i + 1) = tmpHeader.Length
+                dataTo(i + 1) = Mid(tmpHeader, ep(i) + 3, ep(i + 1) - ep(i)).Trim()
                 'Tabは取り除く
                 dataTo(i + 1) = dataTo(i + 1).Replace(Chr(9), "")
             Else

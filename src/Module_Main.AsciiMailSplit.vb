@@ -148,7 +148,7 @@ Partial Module Module_Main
                     Else
                         ' Every other part goes through PartDecode. A non-empty result must
                         ' contain a blank line, or the Substring calls throw. Results accumulate
-                        ' into SaveFileTemp with tmp prepended on each pass.
+                        ' into SaveFileTemp after tmp, which leads it once.
                         Dim tmpSaveFileTemp As String = PartDecode(tmpPart(iCount), c)
                         If tmpSaveFileTemp <> "" Then
                             AllHeader = tmp & tmpSaveFileTemp.Substring(0, tmpSaveFileTemp.IndexOf(vbCrLf & vbCrLf))
@@ -157,7 +157,7 @@ Partial Module Module_Main
                             If String.IsNullOrEmpty(SaveFileTemp) Then
                                 SaveFileTemp = tmp & vbCrLf & vbCrLf & tmpSaveFileTemp
                             Else
-                                SaveFileTemp = tmp & vbCrLf & vbCrLf & SaveFileTemp & vbCrLf & vbCrLf & tmpSaveFileTemp
+                                SaveFileTemp = SaveFileTemp & vbCrLf & vbCrLf & tmpSaveFileTemp
                             End If
                         End If
                     End If
@@ -202,6 +202,7 @@ Partial Module Module_Main
                     Case "multipart/alternative"
                         Dim iBoundary As Integer = headerLower2.IndexOf("boundary=", headerLower2.IndexOf("content-type")) + 9
                         Dim iBoundaryEND As Integer = headerLower2.IndexOf(vbCrLf, iBoundary)
+                        If iBoundaryEND = -1 Then iBoundaryEND = headerLower2.Length
                         file = tmpHeader2.Substring(iBoundary, iBoundaryEND - iBoundary)
 
                         file = "--" & file.Replace("""", "")

@@ -520,9 +520,9 @@ Partial Module Module_Main
 
                     Dim ODBCConn As New OdbcConnection(setConnectionString())
 
-                    ' A failure while opening, filling or reading the schema is dropped without a
-                    ' message. tbl and schema then keep what they held before, which may come from
-                    ' an earlier rule.
+                    ' A failure while opening, filling or reading the schema shows no message. It
+                    ' clears schema, so no earlier rule's columns are used and each mail of this
+                    ' rule is then counted as an error.
                     Try
 
                         MainTableName = tableName.Trim()
@@ -556,6 +556,7 @@ Partial Module Module_Main
 
 
                     Catch ex As Exception
+                        schema = Nothing
 
                     Finally
 
@@ -680,6 +681,7 @@ Partial Module Module_Main
                         readData2.Close()
 
                     Catch ex As Exception
+                        schema = Nothing
 
                     Finally
                         If Not Conn2 Is Nothing Then

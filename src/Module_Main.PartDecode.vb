@@ -147,9 +147,10 @@ Partial Module Module_Main
                         Dim wPart As String = Mid(charStr, 1, InStr(charStr, vbCrLf & vbCrLf))
                         ' InStr and Mid are 1-based. If the blank line starts at position 10, its
                         ' four characters fill positions 10 to 13, and the body starts at Mid(...,
-                        ' 14). The decoded bytes are read as UTF-8 regardless of wCharSet.
+                        ' 14). The decoded bytes are read in wCharSet, or as UTF-8 when the part names
+                        ' no charset.
                         Dim data As Byte() = System.Convert.FromBase64String(Mid(charStr, InStr(charStr, vbCrLf & vbCrLf) + 4))
-                        PartDecode = System.Text.Encoding.UTF8.GetString(data)
+                        PartDecode = If(wCharSet = "", System.Text.Encoding.UTF8.GetString(data), ToSjis_ConvB(data, wCharSet))
                     Else
                         PartDecode = charStr
                     End If
@@ -161,8 +162,9 @@ Partial Module Module_Main
                     Dim wPart As String = Mid(charStr, 1, InStr(charStr, vbCrLf & vbCrLf))
                     Dim data As Byte() = System.Convert.FromBase64String(Mid(charStr, InStr(charStr, vbCrLf & vbCrLf) + 4))
                     ' Unlike the other two HTML paths, this result is not passed through
-                    ' UntaggedText.
-                    PartDecode = System.Text.Encoding.UTF8.GetString(data)
+                    ' UntaggedText, which would remove the blank lines that AsciiMailSplit splits
+                    ' it at.
+                    PartDecode = If(wCharSet = "", System.Text.Encoding.UTF8.GetString(data), ToSjis_ConvB(data, wCharSet))
                 Else
                     PartDecode = UntaggedText(charStr)
                 End If

@@ -435,6 +435,18 @@ Namespace Receive
             Ui.Run(Sub() main.Timer1.Enabled = False)
         End Sub
 
+        ' The columns of the rule before are not used for a table that cannot be read: the insert fails with a message.
+        <Fact>
+        Public Sub ARuleWhoseTableCannotBeReadFailsWithAMessage()
+            Dim main = Setup(Orders)
+            Put(Nothing, Mail("注文1", "Name: 山田"))
+            Rule()
+            Rule("SettingName", "受信2", "TableName", "X")
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Contains("データの追加処理でエラーが発生しました。", Ui.Boxes)
+            Assert.Equal("1通エラー。", Rows(LogFile, "SELECT Result FROM eventLog WHERE ID=4"))
+        End Sub
+
         ' A later start by a new user keeps the timer mode in memory, so none is left behind.
         Public Sub Dispose() Implements IDisposable.Dispose
             autoConnectMode = 0
@@ -595,7 +607,7 @@ Namespace Receive
         End Sub
 
         ' The plain text part follows an HTML part: in a nested alternative, a related part (also holding
-        ' an alternative) and a forwarded message.
+        ' an alternative) and a forwarded message (whose header ends with the boundary).
         <Theory>
         <InlineData("multipart/mixed", "multipart/alternative")>
         <InlineData("multipart/mixed", "multipart/related")>
@@ -608,12 +620,47 @@ Namespace Receive
             Dim part = "--b" & (types.Length - 1) & vbLf & html & "--b" & (types.Length - 1) & vbLf & text & "--b" & (types.Length - 1) & "--" & vbLf
             For i = types.Length - 2 To 0 Step -1
                 Dim head = "Content-Type: " & types(i + 1) & "; boundary=""b" & (i + 1) & """" & vbLf
-                part = If(types(0) = "message/rfc822", head & "Subject: 転送" & vbLf & vbLf & part, "--b" & i & vbLf & head & vbLf & part & "--b" & i & "--" & vbLf)
+                part = If(types(0) = "message/rfc822", "Subject: 転送" & vbLf & head & vbLf & part, "--b" & i & vbLf & head & vbLf & part & "--b" & i & "--" & vbLf)
             Next
             Put(Nothing, Mail("注文", part, "Content-Type: " & types(0) & If(types(0) = "message/rfc822", "", "; boundary=""b0""")))
             Rule()
             Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
             Assert.Equal("山田", Rows(Target, "SELECT Name FROM T"))
+        End Sub
+
+        ' A text part after the plain text follows it in the body, which holds no header.
+        <Fact>
+        Public Sub ATextPartAfterThePlainTextFollowsItInTheBody()
+            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Body MEMO TEXT)")
+            Dim part = Function(type As String, text As String) "--b1" & vbLf & "Content-Type: " & type & "; charset=utf-8" & vbLf & "Content-Transfer-Encoding: 8bit" & vbLf & vbLf & text & vbLf
+            Put(Nothing, Mail("s", part("text/plain", "一行目") & part("text/x-note", "二行目") & "--b1--", "Content-Type: multipart/mixed; boundary=""b1"""))
+            Rule("AttachFolder", Work, "TableMode", 3, "MessageFld", "Body")
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Dim body = Rows(Target, "SELECT Body FROM T")
+            Assert.StartsWith("一行目", body)
+            Assert.EndsWith("二行目", body.TrimEnd())
+        End Sub
+
+        <Fact>
+        Public Sub ABase64HtmlPartIsReadInItsCharset()
+            Dim main = Setup("CREATE TABLE T (ID INTEGER PRIMARY KEY AUTOINCREMENT, Name VARCHAR(50))")
+            Dim html = Convert.ToBase64String(Encoding.GetEncoding(932).GetBytes("<html>" & vbCrLf & vbCrLf & "<body>" & vbCrLf & "Name: 山田" & vbCrLf & "</body></html>"))
+            Put(Nothing, Mail("s", "--b1" & vbLf & "Content-Type: text/html; charset=shift_jis" & vbLf & "Content-Transfer-Encoding: base64" & vbLf & vbLf & html & vbLf & "--b1--", "Content-Type: multipart/mixed; boundary=""b1"""))
+            Rule("AttachFolder", Work)
+            Ui.Run(Sub() main.mnuMailGet_Click(Nothing, Nothing))
+            Assert.Equal("1,山田", Rows(Target, "SELECT * FROM T"))
+        End Sub
+
+        <Fact>
+        Public Sub AFoldedSubjectOnTheLastHeaderLineOfAnEmlIsRead()
+            Dim main = Setup(Orders)
+            Dim dir = Path.Combine(Work, "eml")
+            Directory.CreateDirectory(dir)
+            Dim word = Function(x As String) "=?UTF-8?B?" & Convert.ToBase64String(Encoding.UTF8.GetBytes(x)) & "?="
+            File.WriteAllText(Path.Combine(dir, "1.eml"), ("Content-Type: text/plain; charset=utf-8" & vbLf & "Subject: " & word("注文") & vbLf & " " & word("1") & vbLf & vbLf & "Name: 山田" & vbLf).Replace(vbLf, vbCrLf))
+            Rule("ReceiveMethod", 1, "ConvertFolder", dir)
+            Ui.Run(Sub() Ui.Click(main, "mnuMailGet"))
+            Assert.Equal("注文1,山田", Rows(Target, "SELECT Subject, Name FROM T"))
         End Sub
 
         <Fact>

@@ -485,11 +485,13 @@ Public Class RulesTests
         Assert.Equal({"氏名：/Name", "数量：/Qty"}, {ExcelField(1).ExcelName & "/" & ExcelField(1).DBName, ExcelField(2).ExcelName & "/" & ExcelField(2).DBName})
     End Sub
 
-    ' A row without a field is saved with an empty one; a row cleared by クリア is left out.
+    ' A file whose blank line ends the loading is still saved; a row without a field is saved with an
+    ' empty one; a row cleared by クリア is left out.
     <Fact>
     Public Sub TheDefinitionEditorSavesARowWithoutAFieldAndLeavesOutAClearedRow()
         Dim main = Setup()
         Dim def = Path.Combine(Dir, "定義.csv")
+        File.WriteAllText(def, """氏名："",""Name""" & vbCrLf & vbCrLf)
         Ui.OnModal(Sub(f)
                        TypeRule(f, "受注")
                        Ui.Ctl(Of RadioButton)(f, "RcvMode2").Checked = True
@@ -500,10 +502,9 @@ Public Class RulesTests
         Pick(def)
         Ui.OnModal(Sub(g)
                        Dim grid = Ui.Ctl(Of DataGridView)(g, "DataGridView1")
-                       grid.Rows.Add("氏名：", "Name")
                        grid.Rows.Add("住所：")
                        grid.Rows.Add("数量：", "Qty")
-                       grid.CurrentCell = grid.Rows(2).Cells(0)
+                       grid.CurrentCell = grid.Rows(3).Cells(0)
                        Ui.Click(g, "Clear_Button")
                        Ui.Click(g, "CLOSE_Button")
                    End Sub)
